@@ -1,0 +1,52 @@
+Imports System.IO
+
+<Serializable()>
+Public Class ZedGraphOptions
+
+    '** Contiene la data in cui le option sono state salvate
+    Public Property DataSalvataggio As DateTime
+    Public Property GraphVars As ZedGraphVarCollection
+
+    Public ReadOnly Property HasGraphVars As Boolean
+        Get
+            If GraphVars Is Nothing Then
+                Return False
+            Else
+                Return GraphVars.Count > 0
+            End If
+        End Get
+    End Property
+
+    Public Sub ClearGraphVars()
+        GraphVars.Clear()
+    End Sub
+
+    Public Sub New()
+        GraphVars = New ZedGraphVarCollection()
+    End Sub
+
+    Public Shared Function Load(p_nome_file As String) As ZedGraphOptions
+
+        ' Open the file containing the data that you want to deserialize.
+        Dim fs As Stream = File.Open(p_nome_file, FileMode.Open)
+        Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+        Dim op As Object
+
+        op = formatter.Deserialize(fs)
+        fs.Close()
+        op.GraphVars.RemoveDouble()
+
+        Return DirectCast(op, ZedGraphOptions)
+
+    End Function
+
+    Public Shared Sub Save(p_nome_file As String, o As ZedGraphOptions)
+        o.DataSalvataggio = Date.Now
+        o.GraphVars.RemoveDouble()
+        Dim fs As Stream = File.Open(p_nome_file, FileMode.Create)
+        Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+        formatter.Serialize(fs, o)
+        fs.Close()
+    End Sub
+
+End Class
