@@ -125,9 +125,11 @@ Public Class SerialPortNameSelector
     Private Sub _init_combo()
         _o.Items.Clear()
         Dim ss As List(Of String) = PortNames()
-        ' With no ports, the placeholder is the only item and the control stays disabled.
+        ' With no ports, the placeholder is the only item, selected so that it shows and keeps
+        ' SelectorEnabled from enabling the control.
         If ss.Count = 0 Then
             _o.Items.Add(_msg_not_available)
+            _o.SelectedIndex = 0
             _o.Enabled = False
             Return
         End If
@@ -140,8 +142,9 @@ Public Class SerialPortNameSelector
     Private Sub _init_drop_down_button()
         Dim ss As List(Of String) = PortNames()
         If ss.Count = 0 Then
-            ' Drops any menu from an earlier scan so no stale port can be picked.
-            _tool_strip_drop_down_button.DropDown = Nothing
+            ' Drops any menu from an earlier scan so no stale port can be picked (emptied, not set to
+            ' Nothing, which Mono's ToolStripDropDownItem rejects).
+            _tool_strip_drop_down_button.DropDownItems.Clear()
             _tool_strip_drop_down_button.Image = Nothing
             _tool_strip_drop_down_button.Text = _msg_not_available
             _tool_strip_drop_down_button.Visible = True

@@ -197,9 +197,10 @@ Public Class TermForm
 
         If e.Alt Then
             ' Only top-row digit keys match, because their key codes equal the ASCII digits. Alt+1
-            ' to Alt+9 select slots 0 to 8 and Alt+0 selects slot 9, matching the tooltips.
-            If (e.KeyValue >= Asc("0")) And (e.KeyValue <= Asc("9")) Then
-                Dim ind As Integer = e.KeyValue - Asc("0")
+            ' to Alt+9 select slots 0 to 8 and Alt+0 selects slot 9, matching the tooltips. KeyCode, as
+            ' Mono's KeyValue also carries the Alt bit.
+            If (e.KeyCode >= Asc("0")) And (e.KeyCode <= Asc("9")) Then
+                Dim ind As Integer = e.KeyCode - Asc("0")
                 Dim pos As Integer
                 If ind = 0 Then
                     pos = _NUM_BUTTONS - 1
