@@ -416,7 +416,7 @@ Public Class Clock
         ' *** Calculate each clock element's value: ***
 
         ' Calculate Second-hand value:
-        If (Me._secondHand.Motion = HandMotion.Tick) OrElse UpdateFrequency = 1000 Then
+        If (Me._secondHand.Motion = HandMotion.Step) OrElse UpdateFrequency = 1000 Then
             ' For clocks with Tick Motion Second-hand, use only the seconds component
             _secondHand.Value = _dateTime.Second
         Else
@@ -425,7 +425,7 @@ Public Class Clock
         End If
 
         ' Calculate Minute-hand value:
-        If Me.MinuteHand.Motion = HandMotion.Tick Then
+        If Me.MinuteHand.Motion = HandMotion.Step Then
             ' For clocks with Tick Motion Minute-hand, use only the minutes component
             _minuteHand.Value = _dateTime.Minute
         Else

@@ -6,7 +6,7 @@ Namespace AnalogClock
   ''' <summary>
   ''' Paint arguments that also carry an optional brush and the path of the element being painted.
   ''' </summary>
-  Public Class ElementPaintEventArgs
+  Public Class PaintEventArgs
     Inherits System.Windows.Forms.PaintEventArgs
 #Region " FIELDS "
     Private _brush As Brush
@@ -34,7 +34,7 @@ Namespace AnalogClock
 
     Public Sub New(ByVal graphics As Graphics,
                    ByVal clipRectangle As Rectangle,
-                   ByVal path As GraphicsPath)
+                   Optional ByVal path As GraphicsPath = Nothing)
       MyBase.New(graphics, clipRectangle)
       ' The path is neither copied nor disposed here.
       Me._path = path

@@ -358,7 +358,7 @@ Namespace AnalogClock
 #End Region
 
 #Region " METHODS "
-    Friend Sub Paint(ByVal e As ElementPaintEventArgs)
+    Friend Sub Paint(ByVal e As PaintEventArgs)
       If (Me._visible) Then
         Dim oldSmoothing As SmoothingMode = e.Graphics.SmoothingMode
         ' The cast maps SmoothMode onto SmoothingMode by numeric value.
@@ -404,7 +404,7 @@ Namespace AnalogClock
     ''' <summary>
     ''' The IElement entry point forwards to the Friend Paint.
     ''' </summary>
-    Private Sub PaintElement(ByVal e As ElementPaintEventArgs) Implements IElement.Paint
+    Private Sub PaintElement(ByVal e As PaintEventArgs) Implements IElement.Paint
       Me.Paint(e)
     End Sub
 
