@@ -65,6 +65,7 @@ Public Class Symbols
             Dim angle As Integer = 90 - i * 30
             If angle < 0 Then angle += 360
             Dim _symbol As Symbol = New Symbol(clockRadius, relativeRadius, angle, i, offset)
+            _symbol.Parent = Me
             _items(i) = _symbol
         Next
     End Sub
