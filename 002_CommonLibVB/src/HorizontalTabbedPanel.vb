@@ -8,7 +8,7 @@ Public Class HorizontalTabbedPanel : Inherits TabbedPanel
 
         Dim invisible_btn_count As Integer = 0
 
-        RemoveButtons()
+        bPanel.Controls.Clear()
 
         bPanel.Height = TabbedPanel.Defaults.ButtonHeight + TabbedPanel.Defaults.ButtonsSpace * 2
         For i = 0 To Me.Buttons.Count - 1

@@ -12,6 +12,7 @@ Public Class VerticalTabbedPanel
 
     Public Overrides Sub Build()
         If Buttons Is Nothing Then Exit Sub
+        ButtonsPanel.Controls.Clear()
         '
         Dim top As Integer
         Dim invisible_count As Integer = 0
