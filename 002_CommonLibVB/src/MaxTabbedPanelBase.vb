@@ -427,7 +427,7 @@ Public Class MaxTabbedPanelBase
        End Sub
 
        Public Overridable Sub OnTitleChanged()
-           TitlePanel.ForeColor = TitleForeColor
+           lblTitle.ForeColor = TitleForeColor
            TitlePanel.Invalidate()
        End Sub
 

@@ -4,7 +4,7 @@ Public Class MaxTabbedPanelHoriz
         If Me.Items Is Nothing Then Exit Sub
         If item IsNot Nothing Then 'modifica di un button
             Dim rdb As New RadioButton
-            If FindButton(SelectedKey, rdb) Then
+            If FindButton(item.Key, rdb) Then
                 rdb.Image = item.Immagine
                 rdb.BackgroundImage = item.BackGroundImmagine
                 rdb.Text = item.Text

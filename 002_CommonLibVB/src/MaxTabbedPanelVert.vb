@@ -13,7 +13,7 @@ Public Class MaxTabbedPanelVert
         If item IsNot Nothing Then
             'single item message
             Dim rad As New System.Windows.Forms.RadioButton
-            If Me.FindButton(Me.SelectedKey, rad) Then
+            If Me.FindButton(item.Key, rad) Then
                 rad.Image = item.Immagine
                 rad.Text = item.Text
                 rad.Name = item.Key
