@@ -33,6 +33,9 @@ Partial Public Class ZedGraphFormLegend
 
     Public Sub New()
         InitializeComponent()
+        ' Set before the window exists: changed in Load, it recreates the window, and under Mono
+        ' the first one stays on screen.
+        Me.ShowInTaskbar = False
     End Sub
 
     ''' <summary>
@@ -117,7 +120,6 @@ Partial Public Class ZedGraphFormLegend
     ''' </summary>
     Private Sub Form_EPR_Plot_Legend_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Text = "Legend"
-        Me.ShowInTaskbar = False
 
         ' Initialize grid on load
         _initGrid()
@@ -650,11 +652,12 @@ Partial Public Class ZedGraphFormLegend
 
                 ' For color column, if axis is set, send axis legend name instead of own legend
                 If colName = "Color" Then
-                    ' The Axis value is a TranslationText, while the Name column sends the row Tag
-                    ' (LegendText).
-                    Dim axisLegendName As String = CStr(row.Cells("Axis").Value)
-                    If Not String.IsNullOrEmpty(axisLegendName) Then
-                        legendText = axisLegendName
+                    ' The Axis value is a TranslationText; its item index is the index of the axis
+                    ' var, whose cached row Tag holds the LegendText that the event sends.
+                    Dim axisCell As DataGridViewComboBoxCell = CType(row.Cells("Axis"), DataGridViewComboBoxCell)
+                    Dim axisIndex As Integer = axisCell.Items.IndexOf(axisCell.Value)
+                    If axisIndex >= 0 Then
+                        legendText = CStr(_originalOrder(axisIndex).Tag)
                     End If
                 End If
 

@@ -208,6 +208,30 @@ Public Class ZedGraphParams
         End Set
     End Property
 
+    ''' <summary>
+    ''' The tip follows the mouse and shows the name, value and time of the nearest point of a
+    ''' visible curve; away from every point it is hidden.
+    ''' </summary>
+    Private Sub _zedgraph_MouseMove(sender As Object, e As MouseEventArgs)
+        If _SuspendMouseMoveEvents Then Return
+
+        Dim curve As CurveItem = Nothing
+        Dim i As Integer
+        If Not _zedgraph.GraphPane.FindNearestPoint(e.Location, curve, i) OrElse Not CType(curve, LineItem).Line.IsVisible Then
+            LabelTip.Visible = False
+            Return
+        End If
+
+        Dim g As ZedGraphVar = _options.GraphVars(_zedgraph.GraphPane.CurveList.IndexOf(curve))
+        Dim p As PointPair = curve.Points(i)
+        LabelTip.Text = String.Format("{0}: {1:0.###} {2}{3}{4:0.00} s", If(g.TranslationText <> "", g.TranslationText, g.Name), p.Y, g.Unit, vbCrLf, p.X)
+        ' Near the right edge the tip goes left of the cursor, so it stays inside the graph.
+        LabelTip.Location = New Point(_zedgraph.Left + Math.Min(e.X + 15, _zedgraph.Width - LabelTip.Width),
+                                      _zedgraph.Top + Math.Min(e.Y + 15, _zedgraph.Height - LabelTip.Height))
+        LabelTip.Visible = True
+        LabelTip.BringToFront()
+    End Sub
+
     Private Sub _zedgraph_MouseLeave(sender As Object, e As EventArgs) Handles _zedgraph.MouseLeave
         LabelTip.Visible = False
     End Sub
@@ -306,6 +330,7 @@ Public Class ZedGraphParams
             End If
 
             _options.GraphVars(index).PlotColor = axis.Scale.FontSpec.FontColor
+            _form_legend.UpdateLegendColor(_options.GraphVars(index).LegendText, _options.GraphVars(index).PlotColor)
             _options.GraphVars(index).PlotWidth = curve.Line.Width
             ' The axis range, colour and width chosen in the dialog are copied back into the
             ' variable, so saved options keep them.
@@ -317,7 +342,6 @@ Public Class ZedGraphParams
 
         If (_form_legend.Visible) Then
             _form_legend.UpdateLegend(_options.GraphVars)
-            _form_legend.UpdateLegendColor(_options.GraphVars(index).LegendText, _options.GraphVars(index).PlotColor)
         End If
 
         _update_axis()
