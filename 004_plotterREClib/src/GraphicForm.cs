@@ -42,6 +42,8 @@ namespace plotterREClib
             _infos.Clear();
 
             _graph = new ZedGraphParams { ValuesInLegend = true };
+            // A channel removed from the graph by the user gets no more values.
+            _graph.GraphVarRemoved += (s, e) => _infos.Remove(e.GroupId);
             panelBase.Controls.Add(_graph);
 
             var axisOwners = new Dictionary<string, ZedGraphVar>();
