@@ -57,15 +57,16 @@ namespace plotterREClib
         {
             // The new instance starts before this one exits, so both run briefly; any
             // single-instance or port check will see the old one.
-            Process.Start(Process.GetCurrentProcess().MainModule.FileName);
+            Process.Start(System.Reflection.Assembly.GetEntryAssembly().Location);
             Environment.Exit(0);
         }
         
         /// <summary>Restarts the application preserving original arguments (e.g. -port).</summary>
         public static void RestartApplication(string[] args)
         {
-            // Builds the .exe path (can be in bin/Debug or after build)
-            string exePath = Process.GetCurrentProcess().MainModule.FileName;
+            // Builds the .exe path (can be in bin/Debug or after build). The entry assembly, not the
+            // process's main module, which under Mono is the runtime itself.
+            string exePath = System.Reflection.Assembly.GetEntryAssembly().Location;
 
             // Reconstruct arguments if they exist
             if (args != null && args.Length > 0)

@@ -23,7 +23,7 @@ namespace plotterREClib.Tests
             string path = Path.Combine(Path.GetTempPath(), "plotterREClib_config_test.json");
             File.WriteAllText(path, "old content that is not json");
             Utils.CreateConfigFile(path);
-            Assert.Equal(0, Newtonsoft.Json.Linq.JObject.Parse(File.ReadAllText(path)).Count);
+            Assert.Empty(Newtonsoft.Json.Linq.JObject.Parse(File.ReadAllText(path)));
             File.Delete(path);
             Utils.CreateConfigFile(Path.Combine(path, "missing", "folder.json"));
         }
