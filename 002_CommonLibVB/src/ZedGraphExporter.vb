@@ -140,18 +140,18 @@ Public Class ZedGraphExporter
 		Using w As XmlWriter = XmlWriter.Create(file_name, New XmlWriterSettings() With {.Indent = True})
 			w.WriteStartDocument()
 			w.WriteProcessingInstruction("mso-application", "progid=""Excel.Sheet""")
-			w.WriteStartElement("Workbook", ss)
+			w.WriteStartElement("", "Workbook", ss)
 			w.WriteAttributeString("xmlns", "ss", Nothing, ss)
-			w.WriteStartElement("Worksheet", ss)
-			w.WriteAttributeString("Name", ss, "Graph")
-			w.WriteStartElement("Table", ss)
+			w.WriteStartElement("", "Worksheet", ss)
+			w.WriteAttributeString("ss", "Name", ss, "Graph")
+			w.WriteStartElement("", "Table", ss)
 			For Each r As Object() In rows
-				w.WriteStartElement("Row", ss)
+				w.WriteStartElement("", "Row", ss)
 				For Each v As Object In r
-					w.WriteStartElement("Cell", ss)
+					w.WriteStartElement("", "Cell", ss)
 					If (v IsNot Nothing) Then
-						w.WriteStartElement("Data", ss)
-						w.WriteAttributeString("Type", ss, IIf(TypeOf v Is String, "String", "Number"))
+						w.WriteStartElement("", "Data", ss)
+						w.WriteAttributeString("ss", "Type", ss, IIf(TypeOf v Is String, "String", "Number"))
 						w.WriteString(_text(v))
 						w.WriteEndElement()
 					End If
