@@ -28,7 +28,7 @@ Public Class ZedGraphExporter
 		For Each m As JToken In meta
 			curves.Add(New List(Of JToken))
 		Next
-		Dim files As List(Of String) = Directory.GetFiles(temp_folder, "plot_*.json").Where(Function(f) f <> filename_meta).ToList()
+		Dim files As List(Of String) = Directory.GetFiles(temp_folder, "plot_*.json").Where(Function(f) Path.GetFileName(f) <> "plot_meta.json").ToList()
 		files.Sort(StringComparer.Ordinal)
 		For Each f As String In files
 			For Each chunk As JToken In JArray.Parse(File.ReadAllText(f))
