@@ -28,7 +28,7 @@ Public Class ZedGraphExporter
 		For Each m As JToken In meta
 			curves.Add(New List(Of JToken))
 		Next
-		Dim files As List(Of String) = Directory.GetFiles(temp_folder, "plot_*.json").Where(Function(f) f <> filename_meta).ToList()
+		Dim files As List(Of String) = Directory.GetFiles(temp_folder, "plot_*.json").Where(Function(f) Path.GetFileName(f) <> "plot_meta.json").ToList()
 		files.Sort(StringComparer.Ordinal)
 		For Each f As String In files
 			For Each chunk As JToken In JArray.Parse(File.ReadAllText(f))
@@ -140,18 +140,18 @@ Public Class ZedGraphExporter
 		Using w As XmlWriter = XmlWriter.Create(file_name, New XmlWriterSettings() With {.Indent = True})
 			w.WriteStartDocument()
 			w.WriteProcessingInstruction("mso-application", "progid=""Excel.Sheet""")
-			w.WriteStartElement("Workbook", ss)
+			w.WriteStartElement("", "Workbook", ss)
 			w.WriteAttributeString("xmlns", "ss", Nothing, ss)
-			w.WriteStartElement("Worksheet", ss)
-			w.WriteAttributeString("Name", ss, "Graph")
-			w.WriteStartElement("Table", ss)
+			w.WriteStartElement("", "Worksheet", ss)
+			w.WriteAttributeString("ss", "Name", ss, "Graph")
+			w.WriteStartElement("", "Table", ss)
 			For Each r As Object() In rows
-				w.WriteStartElement("Row", ss)
+				w.WriteStartElement("", "Row", ss)
 				For Each v As Object In r
-					w.WriteStartElement("Cell", ss)
+					w.WriteStartElement("", "Cell", ss)
 					If (v IsNot Nothing) Then
-						w.WriteStartElement("Data", ss)
-						w.WriteAttributeString("Type", ss, IIf(TypeOf v Is String, "String", "Number"))
+						w.WriteStartElement("", "Data", ss)
+						w.WriteAttributeString("ss", "Type", ss, IIf(TypeOf v Is String, "String", "Number"))
 						w.WriteString(_text(v))
 						w.WriteEndElement()
 					End If
