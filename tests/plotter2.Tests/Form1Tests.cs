@@ -73,5 +73,19 @@ namespace plotter2.Tests
                 legend.ForceClose();
             }
         }
+
+        [Fact]
+        public void Closing_WhileRecording_StopsTheRecorderFirst()
+        {
+            using (var form = new Form1())
+            {
+                var gf = form.Controls.OfType<GraphicForm>().Single();
+                gf.StartRecording();
+                // What closing the window runs; nothing was recorded, so no save is offered.
+                typeof(Form1).GetMethod("Form1_FormClosing", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(form, new object[] { form, new FormClosingEventArgs(CloseReason.UserClosing, false) });
+                Assert.False(gf.IsRecording);
+            }
+        }
     }
 }
