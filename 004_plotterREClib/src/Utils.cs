@@ -36,13 +36,10 @@ namespace plotterREClib
                 // Ensures minimum contrast (avoid gray-ish colors)
                 int maxComponent = Math.Max(r, Math.Max(g, b));
                 int minComponent = Math.Min(r, Math.Min(g, b));
-                // Example: r=199, g=199, b=160 gives a luminance of about 0.763 and a contrast of
-                // 39, so the color is accepted. With a maximum component of 199, luminance can
-                // never exceed about 0.78, so many draws fail and the fallback is common.
                 int contrast = maxComponent - minComponent;
                 
                 // Accept if luminance reaches the threshold AND with good contrast
-                if (luminance >= 0.7 && contrast >= 30)
+                if (luminance >= 0.5 && contrast >= 30)
                 {
                     return System.Drawing.Color.FromArgb(r, g, b);
                 }
