@@ -202,7 +202,7 @@ Public Module CryptEngine
             End If
         End If
         Try
-            Compress_Encrypt_File_To_File(s, dst)
+            If Not Compress_Encrypt_File_To_File(s, dst) Then Throw New IOException(dst)
         Catch ex As Exception
             MsgBox("Si è verificato un errore!", MsgBoxStyle.Critical, program_title)
             Return False
@@ -221,7 +221,7 @@ Public Module CryptEngine
             End If
         End If
         Try
-            Decrypt_Decompress_File_To_File(s, dst)
+            If Not Decrypt_Decompress_File_To_File(s, dst) Then Throw New IOException(dst)
         Catch ex As Exception
             MsgBox("Si è verificato un errore!", MsgBoxStyle.Critical, program_title)
             Return False

@@ -87,6 +87,7 @@ Public Class TermForm
         _serial_port.PortName = v_port_name
         _serial_port.BaudRate = v_baud_rate
         _serial_port.Open()
+        If Not _serial_port.IsOpen Then Return
 
         _serial_port_name_selector.SelectorEnabled = False
         _serial_baud_rate_selector.SelectorEnabled = False

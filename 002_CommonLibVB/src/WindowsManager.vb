@@ -266,7 +266,7 @@ Public Class WindowsManager
             Dim abd As APPBARDATA
 
             ' SHAppBarMessage needs cbSize set to the structure size.
-            abd.cbSize = Len(abd)
+            abd.cbSize = Marshal.SizeOf(abd)
 
             If CInt(SHAppBarMessage(ABMsg.ABM_GETSTATE, abd)) = ABS_ALWAYSONTOP Then
                 Return False
@@ -294,7 +294,7 @@ Public Class WindowsManager
         Get
             Dim abd As APPBARDATA
 
-            abd.cbSize = Len(abd)
+            abd.cbSize = Marshal.SizeOf(abd)
 
             If CInt(SHAppBarMessage(ABMsg.ABM_GETSTATE, abd)) = ABS_AUTOHIDE Then
                 Return False

@@ -52,6 +52,16 @@ Public Class CryptEngineTests
     End Sub
 
     <Fact>
+    Public Sub DecryptFile_OfADamagedFile_ShowsTheMessageAndGivesFalse()
+        Dim dat = Path.Combine(NewFolder(), "bad.dat")
+        File.WriteAllBytes(dat, Enumerable.Range(0, 64).Select(Function(i) CByte(i)).ToArray())
+        Dim ok As Boolean = True
+        Assert.Equal("test", CloseNextMessageBox(Sub() ok = CryptEngine.DecryptFile(dat, "test")))
+        Assert.False(ok)
+        Assert.False(File.Exists(Path.ChangeExtension(dat, "xml")))
+    End Sub
+
+    <Fact>
     Public Sub Compress_Encrypt_PARALLEL_WritesAFileThatReadsBack()
         Dim d = NewFolder()
         Dim f = Path.Combine(d, "big.dat")
