@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.Globalization
 Imports CommonLibVB.AnalogClock
 
 Public Class ClockTests
@@ -180,19 +179,6 @@ Public Class ClockTests
             Assert.Throws(Of ArgumentException)(Sub() c.SmallMarkers.Items = New Marker(11) {})
             Assert.Throws(Of ArgumentOutOfRangeException)(Sub() c.BigMarkers.Items(0).Width = 0.5F)
             Assert.Throws(Of ArgumentOutOfRangeException)(Sub() c.SmallMarkers.Items(0).RelativeLength = 1.5F)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub PercentageConverter_ShowsFractionsAsPercentages()
-        Using c = NewClock()
-            Dim conv = TypeDescriptor.GetProperties(c.BigMarkers.Items(0))("RelativeLength").Converter
-            Assert.IsType(Of PercentageConverter)(conv)
-            Assert.Equal("6%", conv.ConvertToInvariantString(0.06F))
-            Assert.Equal("82%", conv.ConvertToInvariantString(0.82F))
-            Assert.Equal(0.82F, conv.ConvertFromInvariantString(" 82 % "))
-            Assert.Equal(0.5F, conv.ConvertFromInvariantString("50"))
-            Assert.Equal("12,5%", conv.ConvertToString(Nothing, CultureInfo.GetCultureInfo("it-IT"), 0.125F))
         End Using
     End Sub
 

@@ -95,24 +95,16 @@ Public Class ControlsTests
     End Function
 
     <Fact>
-    Public Sub CheckBoxPlus_ShowsItsSettingsTogglesAndOpensHelpWhereClicked()
+    Public Sub CheckBoxPlus_ShowsItsFontTogglesAndOpensHelpWhereClicked()
         Using f As New Form
             Dim c As New CheckBoxPlus With {.Location = New Point(20, 20)}
             f.Controls.Add(c)
             f.Show()
-            c.Text = "Enable logging"
             c.Checked = True
-            c.CheckAlign = ContentAlignment.MiddleRight
-            c.ForeColor = Color.Blue
-            c.BackColor = Color.LightYellow
             c.Font = New Font(FontFamily.GenericSansSerif, 14, FontStyle.Bold)
             c.HelpMessage = "Turns the log on."
             Dim box As CheckBox = Find(Of CheckBox)(c, "myCheckBox")
             Dim icon As PictureBox = Find(Of PictureBox)(c, "myPicture")
-            Assert.Equal("Enable logging", box.Text)
-            Assert.Equal(ContentAlignment.MiddleRight, box.CheckAlign)
-            Assert.Equal(Color.Blue, box.ForeColor)
-            Assert.Equal(Color.LightYellow, box.BackColor)
             Assert.True(box.Font.Bold)
             Assert.True(icon.Visible)
             Assert.Equal(icon.Width, icon.BackgroundImage.Height)

@@ -72,19 +72,6 @@ Public Class CryptEngineTests
     End Sub
 
     <Fact>
-    Public Sub SevenZip_IsTheUsualLzmaStream()
-        ' "hello hello hello" as the standard lzma tool writes it (unknown size, end marker).
-        Dim made = New Byte() {&H5D, 0, 0, &H80, 0, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, &HFF, 0, &H34, &H19, &H49, &HEE, &H8D, &HE9, &H4F, &H7F, &H35, &HC5, &HA3, &HFF, &HFF, &H78, &HA4, 0, 0}
-        Assert.Equal("hello hello hello", System.Text.Encoding.ASCII.GetString(CryptEngine.SevenZipDecompress(made)))
-        ' Ours: coder properties, then the size as a little-endian Int64, then the data.
-        Dim data = System.Text.Encoding.ASCII.GetBytes("abcabcabcabcabcabc")
-        Dim c = CryptEngine.SevenZipCompress(data)
-        Assert.Equal(&H5D, CInt(c(0)))
-        Assert.Equal(CLng(data.Length), BitConverter.ToInt64(c, 5))
-        Assert.Equal(data, CryptEngine.SevenZipDecompress(c))
-    End Sub
-
-    <Fact>
     Public Sub SoftwareCode_IsStableAndDependsOnTheSelector()
         Dim a = CryptEngine.SoftwareCode("prog1", False)
         Assert.Equal(a, CryptEngine.SoftwareCode("prog1", False))

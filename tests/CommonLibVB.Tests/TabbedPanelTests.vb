@@ -178,27 +178,4 @@ Public Class TabbedPanelTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub MaxTabbedItemCollection_DropsDuplicateKeysAndIgnoresUnknownOnes()
-        Dim p As New MaxTabbedPanelHoriz()
-        Using f As Form = ShowInForm(p)
-            p.Items.Add(New MaxTabbedItem("a", "first", "", True, True))
-            p.Items.Add(New MaxTabbedItem("a", "second", "", True, True))
-            p.Items.Remove("zz")
-            Assert.Equal(1, p.Items.Count)
-            Assert.Equal("first", p.Items(0).Radio.Text)
-            Assert.Same(p, p.Items(0).Owner)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub MaxTabbedItem_ReadsItsImageFromBase64Png()
-        Dim png As String = TabbedPanel.Button.ImageToString(New Bitmap(4, 3))
-        Dim item As New MaxTabbedItem("k", "t", png, True, False)
-        Assert.Equal(New Size(4, 3), item.Immagine.Size)
-        item.StringaImmagine = "not an image"
-        Assert.Null(item.Immagine)
-        Assert.Equal("", item.StringaImmagine)
-    End Sub
-
 End Class

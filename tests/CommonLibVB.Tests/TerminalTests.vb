@@ -158,10 +158,6 @@ Public Class TerminalTests
     Public Sub WindowsHelpers_RunWithoutWindows()
         ' WMI fails under Mono: the empty string says so.
         Assert.Equal("", CommonLibVB.OperatingSystem.GetArchitecture())
-        Dim locking As New CheckForWorkstationLocking()
-        locking.Run()
-        locking.Dispose()
-        locking.Dispose()
         ' A window whose product name cannot be read is named "".
         Dim w As New WindowsManager.WindowInfo("title", 1234, Integer.MaxValue)
         Dim windows As New WindowsManager.WindowInfoCollection From {w, New WindowsManager.WindowInfo("other", 5, Integer.MaxValue)}

@@ -1,5 +1,8 @@
 using System.Collections.Generic;
 using System.Linq;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading;
 using System.Windows.Forms;
 using CommonLibVB;
 using plotterREClib;
@@ -42,28 +45,49 @@ namespace plotter2.Tests
             }
         }
 
+        static void PumpUntil(System.Func<bool> done)
+        {
+            var end = System.DateTime.Now.AddSeconds(10);
+            bool ok;
+            while (!(ok = done()) && System.DateTime.Now < end) { Application.DoEvents(); Thread.Sleep(20); }
+            Assert.True(ok);
+        }
+
         [Fact]
-        public void Message_LandsOnItsCurvesAndInTheLegendWithTheChannelsDecimals()
+        public void Messages_SentToTheListener_LandOnTheirCurvesAndInTheLegendWithTheChannelsDecimals()
         {
             using (var form = new Form1())
             {
+                // Load starts the listener on 127.0.0.1:8888.
+                form.Show();
                 var graph = Graph(form);
                 var pane = Pane(form);
                 graph.ShowLegend();
                 var legend = Application.OpenForms.OfType<ZedGraphFormLegend>().Last();
                 var grid = Descendants(legend).OfType<DataGridView>().Single();
-                var gf = form.Controls.OfType<GraphicForm>().Single();
-
-                gf.UpdateSignals(Form1.SensorData.FromJson("{\"Time\":1,\"Giri\":1500,\"Inj\":4.6,\"TempGas\":35.2,\"FlagStatus1\":16}").ToCommValueCollection());
 
                 double[] Ys(int id) { var c = pane.CurveList[Index(graph, id)]; return Enumerable.Range(0, c.NPts).Select(i => c.Points[i].Y).ToArray(); }
-                string Shown(int id) => (string)grid.Rows.Cast<DataGridViewRow>()
-                    .Single(r => (string)r.Tag == graph.GraphVars[Index(graph, id)].LegendText).Cells["Value"].Value;
+                string Shown(int id) => ((string)grid.Rows.Cast<DataGridViewRow>()
+                    .Single(r => (string)r.Tag == graph.GraphVars[Index(graph, id)].LegendText).Cells["Value"].Value).Replace(',', '.');
 
-                Assert.Equal(new[] { "1500", "4.60", "35.2", "1" }, new[] { Shown(1001), Shown(1002), Shown(1008), Shown(1020) }
-                    .Select(s => s.Replace(',', '.')));
+                TcpClient client = null;
+                PumpUntil(() => { try { client = new TcpClient("127.0.0.1", 8888) { NoDelay = true }; return true; } catch (SocketException) { return false; } });
+                using (client)
+                {
+                    var stream = client.GetStream();
+                    void Send(string message) { var b = Encoding.ASCII.GetBytes(message); stream.Write(b, 0, b.Length); }
 
-                gf.UpdateSignals(Form1.SensorData.FromJson("{\"Time\":2,\"Giri\":1600,\"Inj2\":3.5,\"FlagStatus1\":15}").ToCommValueCollection());
+                    // A bad message is skipped and the connection stays open.
+                    Send("not json");
+                    var read = System.DateTime.Now.AddMilliseconds(300);
+                    PumpUntil(() => System.DateTime.Now > read);
+                    Send("{\"Time\":1,\"Giri\":1500,\"Inj\":4.6,\"TempGas\":35.2,\"FlagStatus1\":16}");
+                    PumpUntil(() => Shown(1001) == "1500");
+                    Assert.Equal(new[] { "4.60", "35.2", "1" }, new[] { Shown(1002), Shown(1008), Shown(1020) });
+
+                    Send("{\"Time\":2,\"Giri\":1600,\"Inj2\":3.5,\"FlagStatus1\":15}");
+                    PumpUntil(() => Ys(1001).Length == 2);
+                }
                 Assert.Equal(new[] { 1500.0, 1600.0 }, Ys(1001));
                 Assert.Equal(4.6, Ys(1002)[0], 5);
                 // A disabled channel is hidden but still receives its values.
@@ -71,6 +95,11 @@ namespace plotter2.Tests
                 // Gas Mode is bit 4 of FlagStatus1.
                 Assert.Equal(new[] { 1.0, 0.0 }, Ys(1020));
                 legend.ForceClose();
+                form.Close();
+                // Closing stops the listener; its thread then reports the stop in a message box, which is answered here.
+                Form box = null;
+                PumpUntil(() => (box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")) != null);
+                box.Invoke(new MethodInvoker(box.Close));
             }
         }
 

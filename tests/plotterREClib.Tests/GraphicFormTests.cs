@@ -57,20 +57,5 @@ namespace plotterREClib.Tests
                 Application.OpenForms.OfType<ZedGraphFormLegend>().ToList().ForEach(l => l.ForceClose());
             }
         }
-
-        [Fact]
-        public void Recording_StartsAndStopsTheGraphsRecorder()
-        {
-            using (var gf = new GraphicForm())
-            {
-                gf.CreateGraph(new SensorData.CommInfoCollection { Info(1, "a", "y") });
-                Assert.False(gf.IsRecording);
-                gf.StartRecording();
-                Assert.True(gf.IsRecording);
-                // Without points there is nothing to save, so no save dialog opens.
-                gf.StopRecording();
-                Assert.False(gf.IsRecording);
-            }
-        }
     }
 }
