@@ -78,6 +78,8 @@ Public Class ClockTests
         Using c = NewClock()
             c.FrameColor = Color.Red
             c.BorderStyle = BorderStyles.FixedSingle
+            ' The hands follow the time of day and could cross the pixels looked at.
+            c.HourHand.Visible = False : c.MinuteHand.Visible = False : c.SecondHand.Visible = False
             For Each m As Marker In c.BigMarkers.Items
                 m.Width = 6
                 m.RelativeLength = 0.1F
