@@ -15,6 +15,7 @@ namespace plotter2
     private TcpListener _server;
     private Thread _serverThread;
     private string _receivedData;
+    private volatile bool _closing;
     private GraphicForm _graphicForm = null;
     public Form1()
     {
@@ -94,33 +95,47 @@ namespace plotter2
 
           byte[] buffer = new byte[1024];
           int bytesRead;
+          // TCP may split one message over several reads or join several in one read, so what is
+          // read is gathered here until it holds a whole JSON object.
+          string pending = "";
 
-          // Read returns 0 only when the client closes. Until then no other client is accepted, so
-          // only one sender is served at a time.
-          while ((bytesRead = stream.Read(buffer, 0, buffer.Length)) != 0)
+          try
           {
-            try
+            // Read returns 0 only when the client closes. Until then no other client is accepted, so
+            // only one sender is served at a time.
+            while ((bytesRead = stream.Read(buffer, 0, buffer.Length)) != 0)
             {
-              // Each read is parsed as one whole JSON document of at most 1024 bytes. A read
-              // holding only part of a message, or more than one message, fails to parse and is
-              // dropped by the catch below.
-              _receivedData = Encoding.ASCII.GetString(buffer, 0, bytesRead);
-              var sensorData = SensorData.FromJson(_receivedData);
-
-              // UI controls may only be touched on the UI thread. Invoke also blocks this reader
-              // until the update has been applied.
-              this.Invoke(new MethodInvoker(() =>
+              pending += Encoding.ASCII.GetString(buffer, 0, bytesRead);
+              for (int length; (length = MessageLength(pending)) > 0; pending = pending.Substring(length))
               {
-                label1.Text = sensorData.ToString();
-                var commValues = sensorData.ToCommValueCollection();
-                _graphicForm.UpdateSignals(commValues);
-              }));
+                _receivedData = pending.Substring(0, length);
+                if (_receivedData.Trim().Length == 0) continue;
+                try
+                {
+                  // Each message is parsed as one whole JSON document.
+                  var sensorData = SensorData.FromJson(_receivedData);
+
+                  // UI controls may only be touched on the UI thread. Invoke also blocks this reader
+                  // until the update has been applied.
+                  this.Invoke(new MethodInvoker(() =>
+                  {
+                    label1.Text = sensorData.ToString();
+                    var commValues = sensorData.ToCommValueCollection();
+                    _graphicForm.UpdateSignals(commValues);
+                  }));
+                }
+                catch (Exception ex)
+                {
+                  // A bad message is skipped and the connection stays open for the next one.
+                  Console.WriteLine("Errore durante il parsing del messaggio: " + ex.Message);
+                }
+              }
             }
-            catch (Exception ex)
-            {
-              // A bad message is skipped and the connection stays open for the next one.
-              Console.WriteLine("Errore durante il parsing del messaggio: " + ex.Message);
-            }
+          }
+          catch (System.IO.IOException ex)
+          {
+            // A connection reset by the client ends only this connection; the next client is accepted.
+            Console.WriteLine("Errore: " + ex.Message);
           }
 
           stream.Close();
@@ -130,9 +145,26 @@ namespace plotter2
       catch (Exception e)
       {
         // Any failure outside message parsing, such as the listener failing to start, ends this
-        // thread and stops all further reception.
-        MessageBox.Show($"Errore: {e.Message}");
+        // thread and stops all further reception. Closing the form stops the listener on purpose.
+        if (!_closing) MessageBox.Show($"Errore: {e.Message}");
       }
+    }
+
+    // The length of the first message in data: a whole JSON object, or the text before the next
+    // object, which is then reported as a bad message. 0 while the object is not yet complete.
+    static int MessageLength(string data)
+    {
+      int depth = 0;
+      bool inString = false;
+      for (int i = 0; i < data.Length; i++)
+      {
+        char c = data[i];
+        if (inString) { if (c == '\\') i++; else if (c == '"') inString = false; }
+        else if (c == '"' && depth > 0) inString = true;
+        else if (c == '{' && depth++ == 0 && i > 0) return i;
+        else if (c == '}' && depth > 0 && --depth == 0) return i + 1;
+      }
+      return 0;
     }
 
     private void Form1_FormClosing(object sender, FormClosingEventArgs e)
@@ -144,6 +176,7 @@ namespace plotter2
       }
       // Stop closes the listener so that no new client is accepted. Abort then ends the reader
       // thread.
+      _closing = true;
       _server?.Stop();
       _serverThread?.Abort();
     }

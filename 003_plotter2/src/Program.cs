@@ -12,7 +12,7 @@ namespace plotter2
       Application.SetCompatibleTextRenderingDefault(false);
       Application.Run(new Form1());
       // Form1's server thread is a background thread, so closing the window ends the process. Mono
-      // waits for it instead, and the aborted thread waits on its error box: Exit ends it here.
+      // waits for it instead: Exit ends it here.
       Environment.Exit(0);
     }
   }

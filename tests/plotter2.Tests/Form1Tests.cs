@@ -70,36 +70,49 @@ namespace plotter2.Tests
                 string Shown(int id) => ((string)grid.Rows.Cast<DataGridViewRow>()
                     .Single(r => (string)r.Tag == graph.GraphVars[Index(graph, id)].LegendText).Cells["Value"].Value).Replace(',', '.');
 
-                TcpClient client = null;
-                PumpUntil(() => { try { client = new TcpClient("127.0.0.1", 8888) { NoDelay = true }; return true; } catch (SocketException) { return false; } });
-                using (client)
+                TcpClient Connect() { TcpClient c = null; PumpUntil(() => { try { c = new TcpClient("127.0.0.1", 8888) { NoDelay = true }; return true; } catch (SocketException) { return false; } }); return c; }
+                void Pause() { var until = System.DateTime.Now.AddMilliseconds(300); PumpUntil(() => System.DateTime.Now > until); }
+                using (var client = Connect())
                 {
                     var stream = client.GetStream();
                     void Send(string message) { var b = Encoding.ASCII.GetBytes(message); stream.Write(b, 0, b.Length); }
 
                     // A bad message is skipped and the connection stays open.
                     Send("not json");
-                    var read = System.DateTime.Now.AddMilliseconds(300);
-                    PumpUntil(() => System.DateTime.Now > read);
-                    Send("{\"Time\":1,\"Giri\":1500,\"Inj\":4.6,\"TempGas\":35.2,\"FlagStatus1\":16}");
+                    Pause();
+                    // TCP may split a message over two reads, or join two messages in one read.
+                    Send("{\"Time\":1,\"Giri\":1500,\"Inj\":4.6,");
+                    Pause();
+                    Send("\"TempGas\":35.2,\"FlagStatus1\":16}");
                     PumpUntil(() => Shown(1001) == "1500");
                     Assert.Equal(new[] { "4.60", "35.2", "1" }, new[] { Shown(1002), Shown(1008), Shown(1020) });
 
-                    Send("{\"Time\":2,\"Giri\":1600,\"Inj2\":3.5,\"FlagStatus1\":15}");
-                    PumpUntil(() => Ys(1001).Length == 2);
+                    Send("{\"Time\":2,\"Giri\":1600,\"Inj2\":3.5,\"FlagStatus1\":15}{\"Time\":3,\"Giri\":1700}");
+                    PumpUntil(() => Ys(1001).Length == 3);
                 }
-                Assert.Equal(new[] { 1500.0, 1600.0 }, Ys(1001));
+                // A sender that resets its connection ends only that connection.
+                var reset = Connect();
+                reset.GetStream().Write(new byte[] { (byte)'{' }, 0, 1);
+                Pause();
+                reset.Client.LingerState = new LingerOption(true, 0);
+                reset.Client.Close();
+                using (var client = Connect())
+                {
+                    var b = Encoding.ASCII.GetBytes("{\"Time\":4,\"Giri\":1800}");
+                    client.GetStream().Write(b, 0, b.Length);
+                    PumpUntil(() => Ys(1001).Length == 4);
+                }
+                Assert.Equal(new[] { 1500.0, 1600.0, 1700.0, 1800.0 }, Ys(1001));
                 Assert.Equal(4.6, Ys(1002)[0], 5);
                 // A disabled channel is hidden but still receives its values.
                 Assert.Equal(3.5, Ys(1004)[1], 5);
                 // Gas Mode is bit 4 of FlagStatus1.
-                Assert.Equal(new[] { 1.0, 0.0 }, Ys(1020));
+                Assert.Equal(new[] { 1.0, 0.0, 0.0, 0.0 }, Ys(1020));
                 legend.ForceClose();
                 form.Close();
-                // Closing stops the listener; its thread then reports the stop in a message box, which is answered here.
-                Form box = null;
-                PumpUntil(() => (box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm")) != null);
-                box.Invoke(new MethodInvoker(box.Close));
+                // Closing stops the listener on purpose, which is no error to report.
+                Pause();
+                Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f.GetType().Name == "MessageBoxForm");
             }
         }
 
