@@ -108,7 +108,7 @@ Public Class MaxTabbedPanelVert
 
     Private Sub MaxBar_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         If Me._all_buttons_visible Then
-            Me.bPanel.Left = 0
+            Me.bPanel.Top = 0
         End If
     End Sub
 

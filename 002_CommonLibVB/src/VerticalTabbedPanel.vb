@@ -40,7 +40,7 @@ Public Class VerticalTabbedPanel
     End Sub
 
     Private Sub MaxBar_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
-        If _all_buttons_visible() = True Then ButtonsPanel.Left = 0
+        If _all_buttons_visible() = True Then ButtonsPanel.Top = 0
     End Sub
 
     Public Overloads Sub MaxBar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load

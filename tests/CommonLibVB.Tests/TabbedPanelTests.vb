@@ -178,4 +178,27 @@ Public Class TabbedPanelTests
         End Using
     End Sub
 
+    ' Scrolled down, then made tall enough for every button: the strip goes back to the top.
+    <Fact>
+    Public Sub VerticalPanels_ScrollBackToTopWhenEnlargedToFitAll()
+        Dim v As New VerticalTabbedPanel()
+        Using f As Form = ShowInForm(v)
+            AddButtons(v, 12)
+            v.SelectedIndex = 11
+            Assert.False(InView(v.Buttons(0)))
+            v.Dock = DockStyle.Top
+            v.Height = 1500
+            Assert.True(InView(v.Buttons(0)))
+        End Using
+        Dim m As New MaxTabbedPanelVert()
+        Using f As Form = ShowInForm(m)
+            AddItems(m, 12)
+            m.SelectedIndex = 11
+            Assert.False(InView(m.Items(0).Radio))
+            m.Dock = DockStyle.Top
+            m.Height = 1500
+            Assert.True(InView(m.Items(0).Radio))
+        End Using
+    End Sub
+
 End Class
