@@ -514,6 +514,7 @@ Public Class MaxTabbedPanelBase
 
                Dim _tfunc As New Image.GetThumbnailImageAbort(AddressOf ThumbnailCallback)
                Dim _im As Image = Me.Items(Me.SelectedIndex).Immagine
+               If picTitle.Image IsNot Nothing Then picTitle.Image.Dispose()
                If _im Is Nothing Then
                    picTitle.Image = Nothing
                Else
