@@ -683,9 +683,9 @@ Public Class MaxTabbedPanelBase
                Return
            End If
 
-           ' With two or fewer items the selection is left as it is, and only the scroll to the
+           ' With fewer than two items the selection is left as it is, and only the scroll to the
            ' current item happens.
-           If Me.Items.Count > 2 Then
+           If Me.Items.Count > 1 Then
                Me.SelectedIndex = Me.Items.Count - 2
            End If
            ButtonEnsureVisible(SelectedIndex)
