@@ -59,8 +59,9 @@ Public Class HorizontalTabbedPanel : Inherits TabbedPanel
         Dim internalIDrawPoint As New Point((TabbedPanel.Defaults.InternalBorderSize / 2), (TabbedPanel.Defaults.InternalBorderSize / 2))
         Dim internalIDrawSize As New Size(sender.Width - TabbedPanel.Defaults.InternalBorderSize, sender.Height - TabbedPanel.Defaults.InternalBorderSize)
         Dim internalDrawRectangle As New Rectangle(internalIDrawPoint, internalIDrawSize)
-        Dim internalPen As New Pen(TabbedPanel.Defaults.InternalBorderColor, TabbedPanel.Defaults.InternalBorderSize)
-        e.Graphics.DrawRectangle(internalPen, internalDrawRectangle)
+        Using internalPen As New Pen(TabbedPanel.Defaults.InternalBorderColor, TabbedPanel.Defaults.InternalBorderSize)
+            e.Graphics.DrawRectangle(internalPen, internalDrawRectangle)
+        End Using
 
 
     End Sub

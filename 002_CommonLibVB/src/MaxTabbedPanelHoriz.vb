@@ -94,8 +94,9 @@ Public Class MaxTabbedPanelHoriz
         Dim point As New Point(InternalBorderSize / 2, InternalBorderSize / 2)
         Dim size As New Size(sender.Width - InternalBorderSize, sender.Height - InternalBorderSize)
         rect = New Rectangle(point, size)
-        Dim pen As New Pen(InternalBorderColor, InternalBorderSize)
-        e.Graphics.DrawRectangle(pen, rect)
+        Using pen As New Pen(InternalBorderColor, InternalBorderSize)
+            e.Graphics.DrawRectangle(pen, rect)
+        End Using
     End Sub
 
     Private Sub MaxBar_Resize(sender As Object, e As EventArgs) Handles Me.Resize

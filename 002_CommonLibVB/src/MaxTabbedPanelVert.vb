@@ -101,8 +101,9 @@ Public Class MaxTabbedPanelVert
         Dim p As New Point(InternalBorderSize / 2, InternalBorderSize / 2)
         Dim s As New Size(sender.Width - InternalBorderSize, sender.Height - InternalBorderSize)
         Dim rect As New Rectangle(p, s)
-        Dim pen As New Pen(Me.InternalBorderColor, InternalBorderSize)
-        e.Graphics.DrawRectangle(pen, rect)
+        Using pen As New Pen(Me.InternalBorderColor, InternalBorderSize)
+            e.Graphics.DrawRectangle(pen, rect)
+        End Using
     End Sub
 
 
