@@ -106,7 +106,7 @@ Public Class HorizontalTabbedPanel : Inherits TabbedPanel
         If btnLeft + bPanelLeft < 0 Then
             ' Puts the button's left edge ButtonsSpace inside the view.
             bPanel.Left = -1 * btnLeft + TabbedPanel.Defaults.ButtonsSpace
-        ElseIf btnLeft + btnWidth + TabbedPanel.Defaults.ButtonsSpace > subPanelWidth Then
+        ElseIf btnLeft + btnWidth + TabbedPanel.Defaults.ButtonsSpace + bPanelLeft > subPanelWidth Then
             ' Puts the button's right edge ButtonsSpace inside the view's right edge.
             bPanel.Left = -1 * (btnLeft + btnWidth + TabbedPanel.Defaults.ButtonsSpace) + subPanelWidth
         End If

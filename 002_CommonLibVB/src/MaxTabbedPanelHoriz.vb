@@ -135,7 +135,7 @@ Public Class MaxTabbedPanelHoriz
         If left + leftP <= 0 Or left + width + Me.ButtonsSpace + leftP >= widthP Then 'se non visibile 
             If left + leftP < 0 Then
                 bPanel.Left = -left + Me.ButtonsSpace
-            ElseIf left + width + Me.ButtonsSpace > widthP Then
+            ElseIf left + width + Me.ButtonsSpace + leftP > widthP Then
                 bPanel.Left = -(left + width + Me.ButtonsSpace) + widthP
             End If
         End If

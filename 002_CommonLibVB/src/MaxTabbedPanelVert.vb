@@ -144,7 +144,7 @@ Public Class MaxTabbedPanelVert
         If top + extTop < 0 Then
             ' Scrolls down so the button's top lands ButtonsSpace below the top edge of the view.
             Me.bPanel.Top = -top + Me.ButtonsSpace
-        ElseIf top + Height + Me.ButtonsSpace > extHeight Then
+        ElseIf top + Height + Me.ButtonsSpace + extTop > extHeight Then
             ' Scrolls up so the button's bottom plus one gap meets the bottom edge of the view.
             Me.bPanel.Top = -(top + Height + Me.ButtonsSpace) + extHeight
         End If

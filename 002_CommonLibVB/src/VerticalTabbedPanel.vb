@@ -77,7 +77,7 @@ Public Class VerticalTabbedPanel
         If (prevTop + basePanel_top) < 0 Then
             ' Places the button ButtonsSpace below the top edge.
             ButtonsPanel.Top = 0 - prevTop + Defaults.ButtonsSpace
-        ElseIf (prevTop + butt_height + Defaults.ButtonsSpace) > base_height Then
+        ElseIf (prevTop + butt_height + Defaults.ButtonsSpace + basePanel_top) > base_height Then
             ButtonsPanel.Top = 0 - (prevTop + butt_height + Defaults.ButtonsSpace) + base_height
         End If
     End Sub
