@@ -224,12 +224,13 @@ Public Class WindowsManager
         0, 0, 0, 0, SWP_NOMOVE Or SWP_NOSIZE Or SWP_SHOWWINDOW)
     End Sub
     ''' <summary>
-    ''' The Start key is pressed, the second key is pressed while Start is still held, and then
-    ''' Start is released.
+    ''' The Start key is pressed, the second key is pressed and released while Start is still
+    ''' held, and then Start is released.
     ''' </summary>
     Public Shared Sub MinimizeAll()
         keybd_event(VK_STARTKEY, &H0, 0, 0)
         keybd_event(77, &H0, 0, 0)
+        keybd_event(77, &H0, KEYEVENTF_KEYUP, 0)
         keybd_event(VK_STARTKEY, 0, KEYEVENTF_KEYUP, 0)
     End Sub
 
