@@ -87,7 +87,7 @@ Public Class SerialPortEx
     End Sub
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If disposing And Me.Container IsNot Nothing Then
-            Me.Container.Dispose()
+            Me.Container.Remove(Me)
         End If
         ' BaseStream throws when the port is not open, hence the Try.
         Try

@@ -155,6 +155,20 @@ Public Class TerminalTests
     End Sub
 
     <Fact>
+    Public Sub SerialPortEx_DisposedFromAContainer_LeavesTheOtherComponents()
+        Using box As New System.ComponentModel.Container()
+            Dim port As New SerialPortEx(), sibling As New System.ComponentModel.Component()
+            box.Add(port)
+            box.Add(sibling)
+            Dim siblingDisposed As Boolean = False
+            AddHandler sibling.Disposed, Sub() siblingDisposed = True
+            port.Dispose()
+            Assert.False(siblingDisposed)
+            Assert.Equal(New Object() {sibling}, box.Components.Cast(Of Object).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WindowsHelpers_RunWithoutWindows()
         ' WMI fails under Mono: the empty string says so.
         Assert.Equal("", CommonLibVB.OperatingSystem.GetArchitecture())
