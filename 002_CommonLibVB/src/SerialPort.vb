@@ -62,9 +62,12 @@ Public Class SerialPortNameSelector
                 End If
             End If
             Return True
+        Catch ex As UnauthorizedAccessException
+            ' A port held open by a program is busy, not fake, so a later scan probes it again.
+            Return False
         Catch ex As Exception
-            ' A port that threw is remembered for the life of this instance. Plain numeric names
-            ' in that list are skipped by every later PortNames call, including Refresh.
+            ' Any other port that threw is remembered for the life of this instance. Plain numeric
+            ' names in that list are skipped by every later PortNames call, including Refresh.
             _fake_ports.Add(CInt(port_num))
             Return False
         End Try
