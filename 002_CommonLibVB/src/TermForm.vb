@@ -181,6 +181,7 @@ Public Class TermForm
             _save_btn_msg()
 
         End If
+        form.Dispose()
 
     End Sub
 
