@@ -159,8 +159,8 @@ Public Class EcuUpdateManager
     End Sub
     ''' <summary>
     ''' Returns False when the table is missing, so the caller builds a default one. Otherwise any
-    ''' column that can't be read from row 0 is added as a String column and set to "" there.
-    ''' Existing rows and values are kept.
+    ''' column that can't be read from row 0 is added as a String column and, when row 0 exists,
+    ''' set to "" there. Existing rows and values are kept.
     ''' </summary>
     Private Function _check_section(table_name As String, cols As String(), one_row_required As Boolean) As Boolean
         If Not (Me._ds.Tables.Contains(table_name)) Then
@@ -187,9 +187,9 @@ Public Class EcuUpdateManager
                 Dim s = CStr(Me._ds.Tables(table_name).Rows(0)(col))
             Catch ex As Exception
                 ' Adding fails harmlessly when the column already exists but its value could not
-                ' be read; the next line still resets that cell to "".
+                ' be read; the next line still resets that cell to "" in a table with rows.
                 Try : Me._ds.Tables(table_name).Columns.Add(col, GetType(String)) : Catch ex2 As Exception : End Try
-                Me._ds.Tables(table_name).Rows(0)(col) = ""
+                If Me._ds.Tables(table_name).Rows.Count > 0 Then Me._ds.Tables(table_name).Rows(0)(col) = ""
             End Try
         Next
 

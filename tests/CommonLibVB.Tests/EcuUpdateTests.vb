@@ -164,6 +164,22 @@ Public Class EcuUpdateTests
         Assert.Null(m.FindNewVersion("ZZ999999G99", "C1"))
     End Sub
 
+    <Fact>
+    Public Sub EcuUpdateManager_LoadsAnArchiveWhoseSoftwareTableHasNoRows()
+        ' Written with its schema, the empty software table is kept in the file.
+        Dim ds As New DataSet()
+        ds.Tables.Add("TABLE_ARCHIVE").Columns.Add("Rev")
+        ds.Tables(0).Rows.Add("3")
+        ds.Tables.Add("TABLE_SOFTWARE").Columns.Add("FileName")
+        Dim text As New StringWriter()
+        ds.WriteXml(text, XmlWriteMode.WriteSchema)
+        Dim m As New EcuUpdateManager(CryptEngine.Compress_Encrypt_Text_To_ByteArray(text.ToString()))
+        Assert.Equal(0, m.GetTableSoftwareRows().Count)
+        ' The missing columns were added, so a full row fits.
+        AddSoftware(m, "AB123456G01", "C1", "HW1", "G", 1)
+        Assert.Equal(1, m.FindSoftwareByName("AB123456G01").Single().Rev)
+    End Sub
+
     ' --- EcuUpdater ---
 
     Private Shared Function Grid(ParamArray rows()() As String) As DataGridView
