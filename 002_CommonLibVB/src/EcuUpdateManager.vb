@@ -793,7 +793,7 @@ Public Class EcuUpdateManager
             r.Cells(6).Value = 16
             r.Cells(7).Value = ""
             r.Cells(8).Value = 0
-            r.Cells(9).Value = ""
+            r.Cells(9).Value = 0
             r.Cells(10).Value = ""
             r.Cells(11).Value = DateTime.UtcNow.ToString("yyyy-MM-dd HH:mm:ss")
             r.Cells(12).Value = crc32

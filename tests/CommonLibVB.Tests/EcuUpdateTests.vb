@@ -111,6 +111,8 @@ Public Class EcuUpdateTests
             Dim m As New EcuUpdateManager(archive)
             m.ImportGridSoftwareRows(g.Rows)
             Assert.True(File.Exists(archive))
+            ' Rows added as they come, reset flag untouched, still give their SoftwareInfo.
+            Assert.Equal("AB123456G37", New EcuUpdateManager(archive).FindLastSoftwareRev("GRP_A", "HW2").SoftwareName)
 
             ' Reopened from its file, the rows come back sorted by group.
             Dim rows = New EcuUpdateManager(archive).GetTableSoftwareRows()
