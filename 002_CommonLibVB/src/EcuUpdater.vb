@@ -166,14 +166,15 @@ Public Class EcuUpdater
     Private Function _open(ByVal nome_file As String) As Boolean
         _ds = New DataSet()
 
-        ' Read errors are swallowed, so a missing or unreadable file gives an empty DataSet.
-        ' CheckSections then fills it with default sections, and Open still returns True.
+        ' A missing file gives an empty DataSet, which CheckSections fills with default sections.
+        ' A file that cannot be read leaves the catalogue closed, and Open returns False.
         If Exists() Then
             Try
                 DataSetManager.Read(_ds, NomeFile)
 
             Catch ex As Exception
-
+                _IsOpen = False
+                Return _IsOpen
             End Try
 
         End If

@@ -76,6 +76,22 @@ Public Class EcuUpdateTests
         End Using
     End Sub
 
+    ''' <summary>Runs the action while a timer closes each message box it shows; returns how many.</summary>
+    Private Shared Function ClosingMessageBoxes(action As Action) As Integer
+        Dim closed As Integer = 0
+        Using t As New Timer() With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   For Each box In Application.OpenForms.Cast(Of Form).Where(Function(x) x.GetType().Name.Contains("MessageBox")).ToList()
+                                       box.Close()
+                                       closed += 1
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return closed
+    End Function
+
     ''' <summary>A grid whose header can be clicked from code.</summary>
     Private Class ClickGrid
         Inherits DataGridView
@@ -246,6 +262,17 @@ Public Class EcuUpdateTests
         Dim unknown As New EcuUpdater.BoardInfo() With {.Hardware = "HW9", .Firmware = "AB123456G01", .Calibration = "CALX"}
         Assert.False(u.FindUpdate(unknown, res))
         Assert.False(u.GetUpdateInfo(unknown, res))
+    End Sub
+
+    <Fact>
+    Public Sub EcuUpdater_DoesNotOpenACatalogueFileItCannotRead()
+        Dim file = Path.Combine(NewFolder(), "catalogue.dat")
+        IO.File.WriteAllText(file, "not a catalogue")
+        Dim u As New EcuUpdater()
+        Dim opened As Boolean = True
+        Assert.Equal(1, ClosingMessageBoxes(Sub() opened = u.Open(file)))
+        Assert.False(opened)
+        Assert.False(u.IsOpen)
     End Sub
 
     <Fact>
