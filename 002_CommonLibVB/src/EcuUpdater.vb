@@ -190,7 +190,8 @@ Public Class EcuUpdater
             DataSetManager.Read(_ds, byte_array)
 
         Catch ex As Exception
-
+            _IsOpen = False
+            Return _IsOpen
         End Try
 
         _IsOpen = CheckSections()
