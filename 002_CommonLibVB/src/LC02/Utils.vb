@@ -52,7 +52,7 @@ Public Class Utils
 
                 Dim fnlen = 8
                 Dim j = i - fnlen
-                If j > 0 Then
+                If j >= 0 Then
                     Dim isErr As Boolean
                     'strip 2 + 6
                     isErr = False
