@@ -29,7 +29,7 @@ Public Class ZedGraphOptions
 
         ' Open the file containing the data that you want to deserialize.
         Dim fs As Stream = File.Open(p_nome_file, FileMode.Open)
-        Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+        Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter() With {.Binder = New OptionsBinder()}
         Dim op As Object
 
         op = formatter.Deserialize(fs)
@@ -48,5 +48,23 @@ Public Class ZedGraphOptions
         formatter.Serialize(fs, o)
         fs.Close()
     End Sub
+
+    ''' <summary>
+    ''' An options file may hold only the types an options object is made of; any other type is
+    ''' refused before it is built.
+    ''' </summary>
+    Private NotInheritable Class OptionsBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+
+        Private Shared ReadOnly _allowed As Type() = {GetType(ZedGraphOptions), GetType(ZedGraphVarCollection), GetType(ZedGraphVar), GetType(List(Of ZedGraphVar)), GetType(Color)}
+
+        Public Overrides Function BindToType(assemblyName As String, typeName As String) As Type
+            Dim t As Type = Type.GetType(String.Format("{0}, {1}", typeName, assemblyName))
+            If t Is Nothing OrElse Array.IndexOf(_allowed, t) < 0 Then
+                Throw New System.Runtime.Serialization.SerializationException(String.Format("Type not allowed in an options file: {0}", typeName))
+            End If
+            Return t
+        End Function
+    End Class
 
 End Class

@@ -23,4 +23,25 @@ Public Class ZedGraphOptionsTests
         Assert.False(back.HasGraphVars)
     End Sub
 
+    <Serializable()>
+    Public Class NotAnOption
+        Public Shared Built As Boolean = False
+
+        <Runtime.Serialization.OnDeserialized()>
+        Private Sub _built(c As Runtime.Serialization.StreamingContext)
+            Built = True
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub Load_FileOfAnotherType_IsRefusedBeforeItsObjectsAreBuilt()
+        Dim file As String = IO.Path.GetTempFileName()
+        Using fs As IO.Stream = IO.File.Create(file)
+            Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, New NotAnOption())
+        End Using
+        Assert.Throws(Of Runtime.Serialization.SerializationException)(Function() ZedGraphOptions.Load(file))
+        IO.File.Delete(file)
+        Assert.False(NotAnOption.Built)
+    End Sub
+
 End Class
