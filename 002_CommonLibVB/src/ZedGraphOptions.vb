@@ -27,13 +27,13 @@ Public Class ZedGraphOptions
 
     Public Shared Function Load(p_nome_file As String) As ZedGraphOptions
 
-        ' Open the file containing the data that you want to deserialize.
-        Dim fs As Stream = File.Open(p_nome_file, FileMode.Open)
         Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter() With {.Binder = New OptionsBinder()}
         Dim op As Object
 
-        op = formatter.Deserialize(fs)
-        fs.Close()
+        ' Open the file containing the data that you want to deserialize.
+        Using fs As Stream = File.Open(p_nome_file, FileMode.Open)
+            op = formatter.Deserialize(fs)
+        End Using
         op.GraphVars.RemoveDouble()
 
         Return DirectCast(op, ZedGraphOptions)
@@ -43,10 +43,10 @@ Public Class ZedGraphOptions
     Public Shared Sub Save(p_nome_file As String, o As ZedGraphOptions)
         o.DataSalvataggio = Date.Now
         o.GraphVars.RemoveDouble()
-        Dim fs As Stream = File.Open(p_nome_file, FileMode.Create)
-        Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-        formatter.Serialize(fs, o)
-        fs.Close()
+        Using fs As Stream = File.Open(p_nome_file, FileMode.Create)
+            Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+            formatter.Serialize(fs, o)
+        End Using
     End Sub
 
     ''' <summary>
