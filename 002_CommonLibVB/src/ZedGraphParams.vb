@@ -499,8 +499,9 @@ Public Class ZedGraphParams
             Next
 
             ' An axis is shown only if its own variable shares no other axis and at least one
-            ' visible curve is plotted on it.
-            If _options.GraphVars.Item(pane.YAxisList.IndexOf(a)).ReferTo Is Nothing Then
+            ' visible curve is plotted on it. The placeholder axis of an empty pane has no variable
+            ' and stays hidden.
+            If pane.YAxisList.IndexOf(a) < _options.GraphVars.Count AndAlso _options.GraphVars.Item(pane.YAxisList.IndexOf(a)).ReferTo Is Nothing Then
                 a.IsVisible = a_visible
             Else
                 a.IsVisible = False

@@ -168,6 +168,34 @@ Public Class ZedGraphParamsTests
     End Sub
 
     <Fact>
+    Public Sub EmptyGraph_SetsUp_AndDeletingItsOnlyVariableEmptiesItAgain()
+        Using f As New Form()
+            Dim g As New ZedGraphParams()
+            f.Size = New Size(800, 500)
+            f.Controls.Add(g)
+            g.SetupObjects("", "", "")
+            g.Dock = DockStyle.Fill
+            f.Show()
+            g.AddObject(New ZedGraphVar(1, "1__Giri", "rpm", 0, 0, 0, 8000, Color.Red, 2) With {.TranslationText = "RPM"})
+            Dim pane As GraphPane = _zgc(g).GraphPane
+            _zgc(g).Refresh()
+            Using t As Timer = _onForm(Function(x) TypeOf x Is ZedGraphFormProp,
+                                       Sub(d)
+                                           Using yes As Timer = _onForm(Function(x) x.Text = d.Text AndAlso x IsNot d,
+                                                                        Sub(box) box.Controls.OfType(Of Button)().First(Function(b) b.Text.Contains("Yes")).PerformClick())
+                                               CType(d.Controls.Find("btn_delete_curve", True)(0), Button).PerformClick()
+                                           End Using
+                                       End Sub)
+                Dim r As RectangleF = pane.Chart.Rect
+                _raise(_zgc(g), "OnDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, CInt(r.Left) - 10, CInt(r.Top + r.Height / 2), 0))
+            End Using
+            Assert.Equal(0, g.GraphVars.Count)
+            Assert.Equal(0, pane.CurveList.Count)
+            Assert.False(pane.YAxis.IsVisible)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TimeAxisDialog_RefusesAStartNotBelowTheEnd()
         Using d As New ZedGraphFormTimeAxis(20, 20)
             d.Show()
