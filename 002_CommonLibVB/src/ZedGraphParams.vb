@@ -464,6 +464,8 @@ Public Class ZedGraphParams
             If curve.Line.IsVisible = True Then
                 curve.Symbol.Type = SymbolType.Circle
                 curve.Symbol.Fill.Type = FillType.Solid
+            Else
+                curve.Symbol.Type = SymbolType.None
             End If
         Else
             curve.Symbol.Type = SymbolType.None

@@ -196,6 +196,21 @@ Public Class ZedGraphParamsTests
     End Sub
 
     <Fact>
+    Public Sub Legend_VisOffWithSymbolsShown_HidesTheSymbolsToo()
+        Using f As New Form()
+            Dim g As ZedGraphParams = _graph(f)
+            Dim curve As LineItem = CType(_zgc(g).GraphPane.CurveList(0), LineItem)
+            g.Controls.OfType(Of ToolStrip)().Single().Items("ToolStripButtonShowSymbols").PerformClick()
+            Assert.Equal(SymbolType.Circle, curve.Symbol.Type)
+            g.ShowLegend()
+            Dim legend As ZedGraphFormLegend = Application.OpenForms.OfType(Of ZedGraphFormLegend)().Last()
+            _grid(legend).Rows(0).Cells("Vis").Value = False
+            Assert.Equal(SymbolType.None, curve.Symbol.Type)
+            legend.ForceClose()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TimeAxisDialog_RefusesAStartNotBelowTheEnd()
         Using d As New ZedGraphFormTimeAxis(20, 20)
             d.Show()
