@@ -655,6 +655,7 @@ Public Class ZedGraphParams
         End If
 
         Dim index As Integer = _options.GraphVars.IndexOf(p_group_id, p_name)
+        If index = -1 Then Return
         Dim g As ZedGraphVar = _options.GraphVars(index)
 
         _form_legend.UpdateLabelValue(g.LegendText, p_value)

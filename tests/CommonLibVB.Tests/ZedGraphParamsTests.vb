@@ -211,6 +211,20 @@ Public Class ZedGraphParamsTests
     End Sub
 
     <Fact>
+    Public Sub LegendValue_OfAnUnknownVariable_IsIgnored()
+        Using f As New Form()
+            Dim g As ZedGraphParams = _graph(f)
+            g.ValuesInLegend = True
+            g.ShowLegend()
+            Dim legend As ZedGraphFormLegend = Application.OpenForms.OfType(Of ZedGraphFormLegend)().Last()
+            g.UpdateLegendValue(9, "9__Other", "1")
+            g.UpdateLegendValue(1, "1__Giri", "1500")
+            Assert.Equal("1500", _grid(legend).Rows(0).Cells("Value").Value)
+            legend.ForceClose()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TimeAxisDialog_RefusesAStartNotBelowTheEnd()
         Using d As New ZedGraphFormTimeAxis(20, 20)
             d.Show()
