@@ -254,7 +254,9 @@ Public Class ZedGraphParams
         Dim max_object As Object = New Object
 
         Dim index As Integer
-        zedgraph.GraphPane.FindNearestObject(e.Location, zedgraph.CreateGraphics, max_object, index)
+        Using g As Graphics = zedgraph.CreateGraphics
+            zedgraph.GraphPane.FindNearestObject(e.Location, g, max_object, index)
+        End Using
 
         ' Only a hit on a Y axis opens the dialog. The axis index doubles as the variable index
         ' because the lists are aligned.
