@@ -298,17 +298,15 @@ Partial Public Class ZedGraphFormLegend
         ' with no vars takes this path and never sizes the form.
         If currentHash = _lastVarsHash AndAlso _grid.Rows.Count = vars.Count Then
             ' No structural change - just update visibility/en without rebuilding
-            Dim rowIndex As Integer = 0
             For Each v As ZedGraphVar In vars
-                If rowIndex < _grid.Rows.Count Then
-                    Dim row = _grid.Rows(rowIndex)
-                    ' Rows are matched to vars by position, not by Tag. Each assignment raises
-                    ' CellValueChanged, which raises EnChanged or VisChanged.
+                ' Rows are matched to vars by Tag, as sorting reorders them. Each assignment raises
+                ' CellValueChanged, which raises EnChanged or VisChanged.
+                Dim row = _grid.Rows.Cast(Of DataGridViewRow)().FirstOrDefault(Function(r) CStr(r.Tag) = v.LegendText)
+                If row IsNot Nothing Then
                     row.Cells("En").Value = v.En
                     row.Cells("Vis").Value = v.Visible
                     ' Value column is typically read-only and updated via UpdateLabelValue
                 End If
-                rowIndex += 1
             Next
             ' Colors and other properties stay the same
             Return

@@ -108,6 +108,27 @@ Public Class ZedGraphParamsTests
     End Sub
 
     <Fact>
+    Public Sub LegendSortedByName_KeepsEachVarsOwnSettings()
+        Using f As New Form()
+            Dim g As ZedGraphParams = _graph(f)
+            Dim pane As GraphPane = _zgc(g).GraphPane
+            g.ShowLegend()
+            Dim legend As ZedGraphFormLegend = Application.OpenForms.OfType(Of ZedGraphFormLegend)().Last()
+            Dim grid As DataGridView = _grid(legend)
+            Dim clickName = Sub() _raise(grid, "OnColumnHeaderMouseClick", New DataGridViewCellMouseEventArgs(grid.Columns("Name").Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
+            clickName()
+            Assert.Equal("GInjTime", grid.Rows(0).Cells("Name").Value)
+
+            ' A legend update with the same variables reaches the sorted rows of those variables.
+            g.GraphVars(0).Visible = False
+            g.ShowLegend()
+            Assert.Equal({False, True}, pane.CurveList.Cast(Of LineItem)().Select(Function(c) c.Line.IsVisible).ToArray())
+
+            legend.ForceClose()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MouseOnAPoint_ShowsTheTipWithNameAndValue_UnlessSuspended()
         Using f As New Form()
             Dim g As ZedGraphParams = _graph(f)
