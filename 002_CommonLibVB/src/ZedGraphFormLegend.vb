@@ -72,14 +72,15 @@ Partial Public Class ZedGraphFormLegend
     ' Minimum form width to display all columns
     Private _minFormWidth As Integer = 0
 
-    ' Class to store checkbox states for restoration
+    ' Class to store checkbox and axis states for restoration
     Private Class CheckboxState
         ''' <summary>
-        ''' Snapshot of one row's checkboxes, keyed by Tag in _restoreOriginalOrder so the current
-        ''' En/Vis survive a rebuild from the cached rows.
+        ''' Snapshot of one row's checkboxes and axis, keyed by Tag in _restoreOriginalOrder so the
+        ''' current En/Vis/Axis survive a rebuild from the cached rows.
         ''' </summary>
         Public Property EnValue As Boolean
         Public Property VisValue As Boolean
+        Public Property AxisValue As Object
 
         Public Sub New(enVal As Boolean, visVal As Boolean)
             EnValue = enVal
@@ -812,7 +813,7 @@ Partial Public Class ZedGraphFormLegend
     End Sub
 
     ''' <summary>
-    ''' Only En and Vis carry over from the current display; Axis, Value and styles come from the
+    ''' Only En, Vis and Axis carry over from the current display; Value and styles come from the
     ''' cached rows.
     ''' </summary>
     Private Sub _restoreOriginalOrder()
@@ -839,7 +840,7 @@ Partial Public Class ZedGraphFormLegend
                 Dim visState As Boolean = If(row.Cells("Vis").Value IsNot Nothing, Convert.ToBoolean(row.Cells("Vis").Value), False)
                 ' The dictionary compares keys case-sensitively and the last row with a given Tag
                 ' wins.
-                savedValues(lbl) = New ZedGraphFormLegend.CheckboxState(enState, visState)
+                savedValues(lbl) = New ZedGraphFormLegend.CheckboxState(enState, visState) With {.AxisValue = row.Cells("Axis").Value}
             End If
         Next
 
@@ -856,10 +857,13 @@ Partial Public Class ZedGraphFormLegend
             ' Preserve checkbox states from previous grid display
             Dim enValue As Boolean = False
             Dim visValue As Boolean = False
-            ' A cached row with no saved state comes back with both boxes unchecked.
+            Dim axisValue As Object = origRow.Cells(_grid.Columns("Axis").Index).Value
+            ' A cached row with no saved state comes back with both boxes unchecked and its cached
+            ' axis.
             If origRow.Tag IsNot Nothing AndAlso savedValues.ContainsKey(CStr(origRow.Tag)) Then
                 enValue = savedValues(CStr(origRow.Tag)).EnValue
                 visValue = savedValues(CStr(origRow.Tag)).VisValue
+                axisValue = savedValues(CStr(origRow.Tag)).AxisValue
             End If
 
             ' Copy all cell values from original row and preserve styling
@@ -896,7 +900,7 @@ Partial Public Class ZedGraphFormLegend
                     Next
                     ' Raises CellValueChanged for Axis, which re-raises AxisChanged and resets the
                     ' swatch from _var_colors.
-                    newCombo.Value = origCombo.Value
+                    newCombo.Value = axisValue
                 End If
             Next
         Next

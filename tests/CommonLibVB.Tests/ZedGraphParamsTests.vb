@@ -124,6 +124,14 @@ Public Class ZedGraphParamsTests
             g.ShowLegend()
             Assert.Equal({False, True}, pane.CurveList.Cast(Of LineItem)().Select(Function(c) c.Line.IsVisible).ToArray())
 
+            ' Inj gets its own axis while sorted; the third click restores the order, not the axis.
+            grid.Rows(0).Cells("Axis").Value = "GInjTime"
+            Assert.Null(g.GraphVars(1).ReferTo)
+            clickName()
+            clickName()
+            Assert.Equal("RPM", grid.Rows(0).Cells("Name").Value)
+            Assert.Equal("GInjTime", grid.Rows(1).Cells("Axis").Value)
+            Assert.Null(g.GraphVars(1).ReferTo)
             legend.ForceClose()
         End Using
     End Sub
