@@ -26,7 +26,7 @@ Public Class ZedGraphViewer
                 End If
             Next
             ' For a smallest sample of 50 this returns 50 - (5 + 0.1) = 44.9.
-            min -= (min * 0.1) + 0.1
+            min -= (Math.Abs(min) * 0.1) + 0.1
             Return min
         End Function
 
@@ -42,7 +42,7 @@ Public Class ZedGraphViewer
                 End If
             Next
             ' For a largest sample of 50 this returns 50 + (5 + 0.1) = 55.1.
-            max += (max * 0.1) + 0.1
+            max += (Math.Abs(max) * 0.1) + 0.1
             Return max
         End Function
     End Class

@@ -92,6 +92,27 @@ Public Class ZedGraphExporterTests
         Directory.Delete(temp, True)
     End Sub
 
+    <Fact>
+    Public Sub Viewer_SignalWithoutLimits_GetsAnAxisRangeOutsideItsNegativeSamples()
+        Dim z As ZedGraphControl = Nothing
+        Dim temp As String = Nothing
+        Dim rec As ZedGraphRecorder = _recorder(z, temp)
+        rec.RecorderStart()
+        z.GraphPane.CurveList(0).AddPoint(1, 1500)
+        z.GraphPane.CurveList(1).AddPoint(1, -4.6)
+        z.GraphPane.CurveList(1).AddPoint(2, -2)
+        rec.RecorderUpdate(True)
+        Dim file As String = Path.Combine(temp, "out.xlsx")
+        ZedGraphExporter.ExportExcelXlsx(file, temp)
+        Using v As New ZedGraphViewer(file)
+            ' Inj shares the axis of Giri, so the file holds no limits for it.
+            Dim inj As ZedGraphVar = v.Controls.OfType(Of ZedGraphParams)().Single().GraphVars(1)
+            Assert.Equal({-5.16D, -1.7D}, {inj.PlotYaxisMin, inj.PlotYaxisMax})
+            v.CloseExt()
+        End Using
+        Directory.Delete(temp, True)
+    End Sub
+
     ' What the viewer's message box says when it rejects the file; a timer closes the box.
     Private Function _viewer_rejects(file As String) As String
         Dim said As String = Nothing
