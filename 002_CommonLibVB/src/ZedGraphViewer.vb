@@ -327,9 +327,10 @@ Public Class ZedGraphViewer
 
         ' Leggi tutte le righe
         Dim rows As XmlNodeList = tableNode.SelectNodes("ss:Row", nsManager)
-        ' Fewer than 18 rows is rejected before any header is read. Rows 0 to 9 are indexed below
-        ' without checks, so this threshold must stay at least 10.
-        If rows.Count < 18 Then
+        ' Fewer than 11 rows, the header plus one data row as for XLSX, is rejected before any
+        ' header is read. Rows 0 to 9 are indexed below without checks, so this threshold must stay
+        ' at least 10.
+        If rows.Count < 11 Then
             MsgBox("No data rows found!", vbCritical)
             Return False
         End If
