@@ -557,7 +557,10 @@ Public Class ZedGraphViewer
             Dim signalWidth As Single = 2.0F
             If meta.ContainsKey("width") AndAlso Not String.IsNullOrEmpty(meta("width")) Then
                 Try
-                    Single.TryParse(meta("width"), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, signalWidth)
+                    Dim test_width As Single = 0
+                    If Single.TryParse(meta("width"), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, test_width) Then
+                        signalWidth = test_width
+                    End If
                 Catch ex As Exception
                     ' Se fallisce, usa il default
                 End Try
