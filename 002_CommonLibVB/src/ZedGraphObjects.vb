@@ -380,7 +380,10 @@ Public Class ZedGraphRecorder
 	End Sub
 	Public Sub RecorderStop()
 		If (_temp_folder = "") Then Exit Sub
-		If (_vars.Count = 0) Then Exit Sub
+		If (_vars.Count = 0) Then
+			_started = False
+			Exit Sub
+		End If
 		' The final save must run while _started is still True, because _save_temp_graph exits
 		' once it is False.
 		RecorderUpdate(True)
