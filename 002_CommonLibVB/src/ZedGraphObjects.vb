@@ -402,30 +402,31 @@ Public Class ZedGraphRecorder
 	Private Sub _build_graph_file()
 		If (_temp_folder = "") Then Exit Sub
 		If (Not ZedGraphExporter.HasPoints(_temp_folder)) Then Exit Sub
-		Dim dlg As SaveFileDialog = New SaveFileDialog()
-		dlg.Title = "Save file"
-		dlg.Filter = "Excel (xlsx) (*.xlsx)|*.xlsx|Excel (xml) (*.xml)|*.xml|Ascii files (*.ascii)|*.ascii"
-		dlg.FilterIndex = 1
-		dlg.InitialDirectory =
-			IIf(_save_folder <> "", _save_folder, My.Computer.FileSystem.SpecialDirectories.MyDocuments)
-		dlg.RestoreDirectory = False
-		' This gives e.g. "Rig - GRAPH" followed by the date in _FILE_DATE_FORMAT, whose leading
-		' space separates the two.
-		dlg.FileName = IIf(_base_prefix_filename <> "", _base_prefix_filename & " - ", "") & "GRAPH" & DateTime.Now.ToString(_FILE_DATE_FORMAT)
-		If (dlg.ShowDialog() <> DialogResult.OK) Then Exit Sub
-		Dim estensione As String = Path.GetExtension(dlg.FileName).ToLowerInvariant()
-		' The ascii export gets the chosen path with its extension removed; any extension other
-		' than .ascii or .xlsx goes to the XML export.
-		If (estensione = ".ascii") Then
-			ZedGraphExporter.ExportAscii(String.Format("{0}\{1}",
-														Path.GetDirectoryName(dlg.FileName),
-														Path.GetFileNameWithoutExtension(dlg.FileName)),
-										 _temp_folder)
-		ElseIf (estensione = ".xlsx") Then
-			ZedGraphExporter.ExportExcelXlsx(dlg.FileName, _temp_folder)
-		Else
-			ZedGraphExporter.ExportExcelXml(dlg.FileName, _temp_folder)
-		End If
+		Using dlg As SaveFileDialog = New SaveFileDialog()
+			dlg.Title = "Save file"
+			dlg.Filter = "Excel (xlsx) (*.xlsx)|*.xlsx|Excel (xml) (*.xml)|*.xml|Ascii files (*.ascii)|*.ascii"
+			dlg.FilterIndex = 1
+			dlg.InitialDirectory =
+				IIf(_save_folder <> "", _save_folder, My.Computer.FileSystem.SpecialDirectories.MyDocuments)
+			dlg.RestoreDirectory = False
+			' This gives e.g. "Rig - GRAPH" followed by the date in _FILE_DATE_FORMAT, whose leading
+			' space separates the two.
+			dlg.FileName = IIf(_base_prefix_filename <> "", _base_prefix_filename & " - ", "") & "GRAPH" & DateTime.Now.ToString(_FILE_DATE_FORMAT)
+			If (dlg.ShowDialog() <> DialogResult.OK) Then Exit Sub
+			Dim estensione As String = Path.GetExtension(dlg.FileName).ToLowerInvariant()
+			' The ascii export gets the chosen path with its extension removed; any extension other
+			' than .ascii or .xlsx goes to the XML export.
+			If (estensione = ".ascii") Then
+				ZedGraphExporter.ExportAscii(String.Format("{0}\{1}",
+															Path.GetDirectoryName(dlg.FileName),
+															Path.GetFileNameWithoutExtension(dlg.FileName)),
+											 _temp_folder)
+			ElseIf (estensione = ".xlsx") Then
+				ZedGraphExporter.ExportExcelXlsx(dlg.FileName, _temp_folder)
+			Else
+				ZedGraphExporter.ExportExcelXml(dlg.FileName, _temp_folder)
+			End If
+		End Using
 	End Sub
 
 	Private Sub _save_temp_graph()
