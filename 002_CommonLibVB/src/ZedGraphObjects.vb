@@ -385,8 +385,9 @@ Public Class ZedGraphRecorder
 			Exit Sub
 		End If
 		' The final save must run while _started is still True, because _save_temp_graph exits
-		' once it is False.
-		RecorderUpdate(True)
+		' once it is False. Nothing retries it, so its I/O error is passed on and the recorder keeps
+		' running.
+		_save_temp_graph(True)
 		_started = False
 		_build_graph_file()
 	End Sub
@@ -429,7 +430,7 @@ Public Class ZedGraphRecorder
 		End Using
 	End Sub
 
-	Private Sub _save_temp_graph()
+	Private Sub _save_temp_graph(Optional is_final As Boolean = False)
 		If (_temp_folder = "") Then Exit Sub
 		If (Not _started) Then Exit Sub
 		Try
@@ -610,6 +611,7 @@ Public Class ZedGraphRecorder
 			Me._last_save = DateTime.Now
 
 		Catch ex As IOException
+			If (is_final) Then Throw
 		End Try
 	End Sub
 End Class
