@@ -385,9 +385,8 @@ Public Class ZedGraphRecorder
 			Exit Sub
 		End If
 		' The final save must run while _started is still True, because _save_temp_graph exits
-		' once it is False. Nothing retries it, so its I/O error is passed on and the recorder keeps
-		' running.
-		_save_temp_graph(True)
+		' once it is False.
+		RecorderUpdate(True)
 		_started = False
 		_build_graph_file()
 	End Sub
@@ -430,7 +429,7 @@ Public Class ZedGraphRecorder
 		End Using
 	End Sub
 
-	Private Sub _save_temp_graph(Optional is_final As Boolean = False)
+	Private Sub _save_temp_graph()
 		If (_temp_folder = "") Then Exit Sub
 		If (Not _started) Then Exit Sub
 		Try
@@ -611,7 +610,6 @@ Public Class ZedGraphRecorder
 			Me._last_save = DateTime.Now
 
 		Catch ex As IOException
-			If (is_final) Then Throw
 		End Try
 	End Sub
 End Class
