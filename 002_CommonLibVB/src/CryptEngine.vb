@@ -240,7 +240,7 @@ Public Module CryptEngine
 
     Function Compress_Encrypt_Text_To_File(txt As String, dst As String) As Boolean
         Try
-            Compress_Encrypt_ByteArray_To_File(System.Text.Encoding.ASCII.GetBytes(txt), dst)
+            Compress_Encrypt_ByteArray_To_File(System.Text.Encoding.UTF8.GetBytes(txt), dst)
         Catch ex As Exception
             Return False
         End Try
@@ -250,7 +250,7 @@ Public Module CryptEngine
     Function Compress_Encrypt_Text_To_ByteArray(txt As String) As Byte()
         Dim b() As Byte = Nothing
         Try
-            b = Compress_Encrypt_ByteArray_To_ByteArray(System.Text.Encoding.ASCII.GetBytes(txt))
+            b = Compress_Encrypt_ByteArray_To_ByteArray(System.Text.Encoding.UTF8.GetBytes(txt))
         Catch ex As Exception
             Return Nothing
         End Try
@@ -321,13 +321,13 @@ Public Module CryptEngine
         Dim r() As Byte = File.ReadAllBytes(nome_file)
         Dim b1() As Byte = _DecryptBuffer(r)
         Dim b2() As Byte = SevenZipHelper.Decompress(b1)
-        Return System.Text.Encoding.ASCII.GetString(b2)
+        Return System.Text.Encoding.UTF8.GetString(b2)
     End Function
 
     Function Decrypt_Decompress_ByteArray_To_Text(ByVal b0() As Byte) As String
         Dim b1() As Byte = _DecryptBuffer(b0)
         Dim b2() As Byte = SevenZipHelper.Decompress(b1)
-        Return System.Text.Encoding.ASCII.GetString(b2)
+        Return System.Text.Encoding.UTF8.GetString(b2)
     End Function
 
 End Module

@@ -29,6 +29,7 @@ Public Class CryptEngineTests
         Dim c = CryptEngine.CryptString(s)
         Assert.NotEqual(s, c)
         Assert.Equal(s, CryptEngine.DecryptString(c))
+        Assert.Equal("Velocità 30 °C", CryptEngine.DecryptString(CryptEngine.CryptString("Velocità 30 °C")))
         Assert.Equal("", CryptEngine.CryptString(""))
         Assert.Equal("", CryptEngine.DecryptString(""))
         Assert.Equal("", CryptEngine.DecryptString(Convert.ToBase64String(System.Text.Encoding.ASCII.GetBytes("not made by CryptString"))))
