@@ -80,7 +80,8 @@ namespace plotterREClib
             {
                 Point p = f.Location;
                 Size s = f.Size;
-                p = f.PointToScreen(p);
+                // Location is in the parent's coordinates, so the parent maps it to the screen.
+                p = f.Parent?.PointToScreen(p) ?? p;
                 Left = p.X;
                 Top = p.Y;
                 Right = p.X + s.Width;
