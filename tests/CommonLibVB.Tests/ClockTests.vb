@@ -108,6 +108,19 @@ Public Class ClockTests
     End Sub
 
     <Fact>
+    Public Sub Clock_RoundFixedSingleDrawsTheSquareFrameAndNoRoundOne()
+        Using c = NewClock()
+            c.FrameColor = Color.Red
+            c.HourHand.Visible = False : c.MinuteHand.Visible = False : c.SecondHand.Visible = False
+            c.BorderStyle = BorderStyles.RoundFixedSingle
+            Using bmp = c.Render()
+                Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(0, 50).ToArgb())
+                Assert.Equal(0, Enumerable.Range(1, 197).Count(Function(x) bmp.GetPixel(x, 50).ToArgb() = Color.Red.ToArgb()))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Clock_RaisesPaintingAndPaintedEventsForEveryLayer()
         Using c = NewClock()
             Dim seen As New Dictionary(Of String, Integer)
@@ -177,7 +190,7 @@ Public Class ClockTests
             Assert.Throws(Of ArgumentOutOfRangeException)(Sub() c.UtcOffset = New TimeSpan(-23, 0, -1))
             c.UtcOffset = New TimeSpan(-23, 0, 0)
             Assert.InRange((c.Value - Date.UtcNow.AddHours(-23)).TotalSeconds, -2, 2)
-            Assert.Throws(Of InvalidEnumArgumentException)(Sub() c.BorderStyle = CType(3, BorderStyles))
+            Assert.Throws(Of InvalidEnumArgumentException)(Sub() c.BorderStyle = CType(7, BorderStyles))
             Assert.Throws(Of ArgumentException)(Sub() c.SmallMarkers.Items = New Marker(11) {})
             Assert.Throws(Of ArgumentOutOfRangeException)(Sub() c.BigMarkers.Items(0).Width = 0.5F)
             Assert.Throws(Of ArgumentOutOfRangeException)(Sub() c.SmallMarkers.Items(0).RelativeLength = 1.5F)

@@ -26,7 +26,7 @@ Namespace AnalogClock
         ''' <summary>
         ''' A small border on base circle of the clock and a retangular border around the whole control
         ''' </summary>
-        RoundFixedSingle = 5
+        RoundFixedSingle = 3
         ''' <summary>
         ''' A frame placed where usually there are numbers, symbols or markers and a retangular border around the whole control
         ''' </summary>
