@@ -121,6 +121,17 @@ Public Class ClockTests
     End Sub
 
     <Fact>
+    Public Sub Clock_ResizeRaisesTheResizeEvent()
+        Using c = NewClock()
+            Dim resized As Integer = 0
+            AddHandler c.Resize, Sub(s, e) resized += 1
+            c.Size = New Size(120, 120)
+            Assert.Equal(1, resized)
+            Assert.Equal(60.0F, c.Symbols.ClockRadius)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Clock_RaisesPaintingAndPaintedEventsForEveryLayer()
         Using c = NewClock()
             Dim seen As New Dictionary(Of String, Integer)

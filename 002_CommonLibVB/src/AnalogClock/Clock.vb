@@ -631,6 +631,7 @@ Public Class Clock
         _smallMarkers.ClockRadius = _radius
         _symbols.ClockRadius = _radius
         Refresh()
+        MyBase.OnResize(e)
     End Sub
 
     Protected Overridable Sub OnTimeChanged(e As EventArgs)
