@@ -132,6 +132,16 @@ Public Class ClockTests
     End Sub
 
     <Fact>
+    Public Sub Symbol_WithoutAParentTakesChanges()
+        Using s As New Symbol(100, 0.82F, 90, 0, Point.Empty)
+            s.Color = Color.Red
+            s.Text = "XII"
+            Assert.Equal(Color.Red, s.Color)
+            Assert.Equal("XII", s.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Clock_RaisesPaintingAndPaintedEventsForEveryLayer()
         Using c = NewClock()
             Dim seen As New Dictionary(Of String, Integer)

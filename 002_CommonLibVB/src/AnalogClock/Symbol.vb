@@ -28,7 +28,7 @@ Public Class Symbol
     Private _visible As Boolean
     ''' <summary>
     ''' Not serialized, so it is Nothing after deserialization until Symbols.Paint sets it again.
-    ''' OnPropertyChanged calls through it, so it must be set before any setter changes a value.
+    ''' OnPropertyChanged reports changes through it only while it is set.
     ''' </summary>
     <NonSerialized()>
     Private _parent As Symbols
@@ -370,7 +370,8 @@ Public Class Symbol
 
     Protected Overridable Sub OnPropertyChanged(ByVal e As PropertyChangedEventArgs)
         ' Changes are reported through the parent collection, not through this symbol's own event.
-        _parent.OnElementPropertyChanged(Me, e)
+        ' A symbol with no parent yet has no one to report to.
+        If _parent IsNot Nothing Then _parent.OnElementPropertyChanged(Me, e)
     End Sub
 
 #Region " IDisposable Implementation "
