@@ -11,10 +11,10 @@ Public Class PanelMap
     Public Class PanelItemCollection
         Inherits Generic.List(Of PanelItem)
 
-        Public ReadOnly Property TotalNum As Integer
+        Public ReadOnly Property TotalNum As Double
             Get
                 ' calcola la somma totale
-                Dim sum As Integer = 0
+                Dim sum As Double = 0
                 For x As Integer = 0 To Count - 1
                     sum += Me.Item(x).Num
                 Next
@@ -24,7 +24,7 @@ Public Class PanelMap
 
         ' ricalcola il percento
         Public Sub UpdatePerc()
-            Dim tot_num As Integer = TotalNum
+            Dim tot_num As Double = TotalNum
             For x As Integer = 0 To Count - 1
                 ' Perc is each item's share of the total; for example, Num 30 of a total of 120
                 ' gives 0.25.

@@ -218,6 +218,19 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub PanelMap_SharesOfFractionalNumsSumToOne()
+        Using f As New Form With {.ClientSize = New Size(600, 400)}
+            Dim m As New PanelMap
+            f.Controls.Add(m)
+            For Each n As Double In {0.5, 0.5, 0.5}
+                m.AddItem("half", n)
+            Next
+            Assert.Equal(1.0, m.Items.Sum(Function(i) i.Perc), 6)
+            Assert.Equal(0.5 / 101.5, m.Items(3).Perc, 6)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TextBrowseFile_BrowsesShowsDefaultTextAndTakesDropsOfItsType()
         Using f As New Form
             Dim other As New TextBox
