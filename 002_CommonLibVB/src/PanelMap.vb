@@ -323,7 +323,11 @@ Public Class PanelMap
     Private Sub _show_result()
         Dim max As Double = _items.MaxValue
 
+        Dim old_labels As Control() = Me.Controls.Cast(Of Control)().ToArray()
         Me.Controls.Clear()
+        For Each old As Control In old_labels
+            old.Dispose()
+        Next
         For x As Integer = 0 To _items.Count - 1
             Dim l As Label = New Label
             l.Name = "Label_" & x

@@ -231,6 +231,17 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
+    Public Sub PanelMap_DisposesOldLabels()
+        Using f As New Form With {.ClientSize = New Size(600, 400)}
+            Dim m As New PanelMap
+            f.Controls.Add(m)
+            Dim old As Control = m.Controls("Label_0")
+            m.AddItem("b", 60)
+            Assert.True(old.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TextBrowseFile_BrowsesShowsDefaultTextAndTakesDropsOfItsType()
         Using f As New Form
             Dim other As New TextBox
