@@ -431,12 +431,12 @@ Public Class PanelMap
     ''' </summary>
     Public Function Load(nome_file As String, ByRef error_msg As String) As Boolean
         Try
-            Dim stream As IO.Stream = IO.File.Open(nome_file, IO.FileMode.Open)
-            Dim formatter As Runtime.Serialization.Formatters.Binary.BinaryFormatter = New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
-            ' Only the types accepted by PanelItemBinder may be read from the file.
-            formatter.Binder = New PanelItemBinder()
-            _items = CType(formatter.Deserialize(stream), PanelItemCollection)
-            stream.Close()
+            Using stream As IO.Stream = IO.File.Open(nome_file, IO.FileMode.Open)
+                Dim formatter As Runtime.Serialization.Formatters.Binary.BinaryFormatter = New Runtime.Serialization.Formatters.Binary.BinaryFormatter()
+                ' Only the types accepted by PanelItemBinder may be read from the file.
+                formatter.Binder = New PanelItemBinder()
+                _items = CType(formatter.Deserialize(stream), PanelItemCollection)
+            End Using
         Catch ex As Exception
             error_msg = ex.Message
             Return False

@@ -231,13 +231,19 @@ Public Class ControlsTests
     End Sub
 
     <Fact>
-    Public Sub PanelMap_DisposesOldLabels()
+    Public Sub PanelMap_DisposesOldLabelsAndReleasesABadFile()
         Using f As New Form With {.ClientSize = New Size(600, 400)}
             Dim m As New PanelMap
             f.Controls.Add(m)
             Dim old As Control = m.Controls("Label_0")
             m.AddItem("b", 60)
             Assert.True(old.IsDisposed)
+
+            Dim err As String = Nothing
+            Dim bad As String = TempFile("badmap.bin", "not a map")
+            Assert.False(m.Load(bad, err))
+            ' The file is closed again, so it can be opened for sole use.
+            IO.File.Open(bad, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Dispose()
         End Using
     End Sub
 
