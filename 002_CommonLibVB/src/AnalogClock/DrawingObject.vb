@@ -22,7 +22,7 @@ Namespace AnalogClock
     ''' Indicates the drawing object (Pen or Brush) for the element.
     ''' </summary>
     <Description("Indicates the drawing object (Pen or Brush) for the element."),
-     DefaultValue(GetType(System.Windows.Forms.DrawMode), "Brush")>
+     DefaultValue(GetType(DrawObject), "Brush")>
     Public Property DrawObject As DrawObject
       Get
         Return Me._drawObject
