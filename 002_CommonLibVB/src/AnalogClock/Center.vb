@@ -128,7 +128,7 @@ Public Class Center
                 ' Values outside the SmoothMode enum throw rather than being stored.
                 If System.Enum.IsDefined(GetType(SmoothMode), value) Then
                     _smoothMode = value
-                    OnPropertyChanged(New PropertyChangedEventArgs("SmoothingMode"))
+                    OnPropertyChanged(New PropertyChangedEventArgs("SmoothMode"))
                 Else
                     Throw New System.ComponentModel.InvalidEnumArgumentException( _
                         "value", value, GetType(SmoothMode))
