@@ -175,7 +175,7 @@ Namespace AnalogClock
           If (value < 0 Or value > 1) Then Throw New ArgumentOutOfRangeException("value", value, "The value should be in the range 0% to 100%.")
           Me._tailRelativeLength = value
           Me.UpdateBasePath()
-          Me.OnPropertyChanged(New PropertyChangedEventArgs("RelativeTailLength"))
+          Me.OnPropertyChanged(New PropertyChangedEventArgs("TailRelativeLength"))
         End If
       End Set
     End Property
