@@ -19,9 +19,13 @@ Namespace AnalogClock
         Return Me._brush
       End Get
       Set(ByVal value As Brush)
-        ' The setter stores a clone, so the caller keeps its own brush. Nothing is ignored and
-        ' leaves the current brush in place.
-        If (Not value Is Nothing) Then Me._brush = CType(value.Clone, Brush)
+        ' The setter stores a clone, so the caller keeps its own brush, and disposes the clone it
+        ' replaces. Nothing is ignored and leaves the current brush in place.
+        If (Not value Is Nothing) Then
+          Dim old As Brush = Me._brush
+          Me._brush = CType(value.Clone, Brush)
+          If (Not old Is Nothing) Then old.Dispose()
+        End If
       End Set
     End Property
 
