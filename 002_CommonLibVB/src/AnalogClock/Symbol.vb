@@ -291,7 +291,7 @@ Public Class Symbol
 
     Public Sub New(ByVal clockRadius As Single, ByVal relativeRadius As Single, ByVal angle As Single, ByVal index As Integer, ByVal offset As Point)
         ' index must be 0 to 11 because it selects the default label.
-        Me.New(angle, numerics(index), New Font("Engravers MT", 9.75F, FontStyle.Bold), Color.Black, offset, index, True, True, SymbolStyle.Numeric, clockRadius, relativeRadius, TextRenderingHint.SystemDefault)
+        Me.New(angle, numerics(index), Nothing, Color.Black, offset, index, True, True, SymbolStyle.Numeric, clockRadius, relativeRadius, TextRenderingHint.SystemDefault)
     End Sub
 
     ''' <summary>
