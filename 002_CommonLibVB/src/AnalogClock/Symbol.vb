@@ -52,7 +52,7 @@ Public Class Symbol
         Set(ByVal value As String)
             ' Like every setter here, it notifies only on a real change, so assigning the same
             ' value raises no PropertyChanged.
-            If Not _text.Equals(value) Then
+            If Not String.Equals(_text, value) Then
                 _text = value
                 OnPropertyChanged(New PropertyChangedEventArgs("Text"))
             End If
