@@ -32,7 +32,10 @@ Public Class CheckBoxPlus
 
         ' The icon side follows the caption's measured line height in the current font. Only the
         ' height is used, so the 1000 width cap just bounds the measurement.
-        Dim msf As SizeF = _MeasureText(Me.CreateGraphics, Me.Text, Me.Font, 1000)
+        Dim msf As SizeF
+        Using g As Graphics = Me.CreateGraphics
+            msf = _MeasureText(g, Me.Text, Me.Font, 1000)
+        End Using
         ' Example: a measured height of 15.3 plus the 1 of padding gives 16.3, so CInt yields a 16
         ' by 16 icon.
         myPicture.BackgroundImage = _ResizeBitmap(My.Resources.help.ToBitmap, CInt(msf.Height), CInt(msf.Height))
