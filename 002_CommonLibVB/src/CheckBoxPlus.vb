@@ -38,7 +38,11 @@ Public Class CheckBoxPlus
         End Using
         ' Example: a measured height of 15.3 plus the 1 of padding gives 16.3, so CInt yields a 16
         ' by 16 icon.
-        myPicture.BackgroundImage = _ResizeBitmap(My.Resources.help.ToBitmap, CInt(msf.Height), CInt(msf.Height))
+        Dim old_image As Image = myPicture.BackgroundImage
+        Using help_icon As Icon = My.Resources.help, source As Bitmap = help_icon.ToBitmap
+            myPicture.BackgroundImage = _ResizeBitmap(source, CInt(msf.Height), CInt(msf.Height))
+        End Using
+        If old_image IsNot Nothing Then old_image.Dispose()
         myPicture.Visible = True
         myPicture.Width = CInt(msf.Height)
         ' Matching the checkbox height keeps both in one row, and the centered background layout
@@ -180,7 +184,9 @@ Public Class CheckBoxPlus
 
     Private Shared Function _ResizeBitmap(ByVal b As Bitmap, ByVal nWidth As Integer, ByVal nHeight As Integer) As Bitmap
         Dim result As New Bitmap(nWidth, nHeight)
-        Graphics.FromImage(result).DrawImage(b, 0, 0, nWidth, nHeight)
+        Using g As Graphics = Graphics.FromImage(result)
+            g.DrawImage(b, 0, 0, nWidth, nHeight)
+        End Using
         Return result
     End Function
 
