@@ -180,6 +180,7 @@ Public Class CheckBoxPlus
         frmLabelPlus.Location = location
         ' The popup is modal, so this handler returns only after it closes.
         frmLabelPlus.ShowDialog()
+        frmLabelPlus.Dispose()
     End Sub
 
     Private Shared Function _ResizeBitmap(ByVal b As Bitmap, ByVal nWidth As Integer, ByVal nHeight As Integer) As Bitmap
