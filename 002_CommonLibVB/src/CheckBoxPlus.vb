@@ -201,6 +201,7 @@ Public Class CheckBoxPlus
 
         ' Measure string.
         Dim proposedSize As SizeF = g.MeasureString(text, f, maxWidth, sf)
+        sf.Dispose()
         proposedSize.Width = proposedSize.Width + 1
         proposedSize.Height = proposedSize.Height + 1
         Return proposedSize
