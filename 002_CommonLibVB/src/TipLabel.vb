@@ -9,8 +9,9 @@ Public Class TipLabel
     Protected Overrides Sub OnPaint(e As PaintEventArgs)
         MyBase.OnPaint(e)
         Dim r As Rectangle = New Rectangle(0, 0, Me.Width - 1, Me.Height - 1)
-        Dim p As Pen = New Pen(Color.DarkGray, 1)
-        e.Graphics.DrawRectangle(p, r)
+        Using p As Pen = New Pen(Color.DarkGray, 1)
+            e.Graphics.DrawRectangle(p, r)
+        End Using
     End Sub
 
 End Class
