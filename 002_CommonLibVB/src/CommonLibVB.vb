@@ -198,6 +198,7 @@ Public Class ResizeableControl
                     End If
             End Select
         End If
+        g.Dispose()
         If IsLeftButtonHeld And ObjectEdge <> EdgeEnum.None Then
             CurrentControl.SuspendLayout()
             Select Case ObjectEdge
