@@ -178,7 +178,7 @@ Namespace AnalogClock
         If (Me._smoothMode <> value) Then
           If [Enum].IsDefined(GetType(SmoothMode), value) Then
             Me._smoothMode = value
-            Me.OnPropertyChanged(New PropertyChangedEventArgs("SmoothingMode"))
+            Me.OnPropertyChanged(New PropertyChangedEventArgs("SmoothMode"))
           Else : Throw New InvalidEnumArgumentException("value", value, GetType(SmoothMode))
           End If
         End If

@@ -214,9 +214,7 @@ Public Class Symbol
         Set(ByVal value As Boolean)
             If Not _upRight.Equals(value) Then
                 _upRight = value
-                ' Listeners matching on the name must use "UpRight", which differs in case from
-                ' the property name.
-                OnPropertyChanged(New PropertyChangedEventArgs("UpRight"))
+                OnPropertyChanged(New PropertyChangedEventArgs("Upright"))
             End If
         End Set
     End Property
