@@ -720,6 +720,9 @@ Partial Public Class ZedGraphFormLegend
         ' After sorting, properly set selection/focus by selecting row first, then a cell
         ' This tells the DataGridView which row is "active" - fixes selection/copy issues
         If didSort Then
+            ' The first cell of the rebuilt rows may be in edit with the value it had before its
+            ' value was copied (Mono does so); cancelling keeps the copied En instead of that one.
+            _grid.CancelEdit()
             ' Clear selection first
             _grid.ClearSelection()
             ' Resume layout to allow UI update

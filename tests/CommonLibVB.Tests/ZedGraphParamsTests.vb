@@ -118,6 +118,7 @@ Public Class ZedGraphParamsTests
             Dim clickName = Sub() _raise(grid, "OnColumnHeaderMouseClick", New DataGridViewCellMouseEventArgs(grid.Columns("Name").Index, -1, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
             clickName()
             Assert.Equal("GInjTime", grid.Rows(0).Cells("Name").Value)
+            Assert.Equal({True, True}, g.GraphVars.Select(Function(v) v.En).ToArray())
 
             ' A legend update with the same variables reaches the sorted rows of those variables.
             g.GraphVars(0).Visible = False
