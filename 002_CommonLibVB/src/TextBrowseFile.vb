@@ -89,19 +89,17 @@ Public Class TextBrowseFile
     Private Sub txt_filename_TextChanged(sender As Object, e As EventArgs) Handles txt_filename.TextChanged
         ' The replaced font is disposed once the box has its handle; before that the box may still
         ' lay out its text with it (as under Mono), so that one is kept.
+        Dim _font_old As Font = txt_filename.Font
         If (txt_filename.Text.Trim = _default_txt) Then
             txt_filename.ForeColor = _color_txt_filename_none
-            Dim _font_old As Font = txt_filename.Font
             Dim _font_normal As New Font(txt_filename.Font, FontStyle.Italic)
             txt_filename.Font = _font_normal
-            If txt_filename.IsHandleCreated Then _font_old.Dispose()
         Else
             txt_filename.ForeColor = _color_txt_filename_selected
-            Dim _font_old As Font = txt_filename.Font
             Dim _font_normal As New Font(txt_filename.Font, FontStyle.Regular)
             txt_filename.Font = _font_normal
-            If txt_filename.IsHandleCreated Then _font_old.Dispose()
         End If
+        If txt_filename.IsHandleCreated Then _font_old.Dispose()
     End Sub
     Private Sub btn_browse_Click(sender As Object, e As EventArgs) Handles btn_browse.Click
         Dim _browse As New Dialog.DialogExt(_file_type, "Select file")
