@@ -90,18 +90,13 @@ namespace plotterREClib
         }
         /// <summary>
         /// WM_SIZING is consumed here and never passed to the base handler, so a drag on the edge
-        /// does not resize the control; the values read inside the branch are not used.
+        /// does not resize the control.
         /// </summary>
         protected override void WndProc(ref System.Windows.Forms.Message m)
 		{
             bool toDo = true;
             if (m.Msg == WM_SIZING)
             {
-                long size = Size.Width * Size.Height;
-                Point padding = new Point(m.LParam.ToInt32());
-                PointToClient(padding);
-                RECT rect = (RECT)Marshal.PtrToStructure(m.LParam, typeof(RECT));
-                int r = m.WParam.ToInt32();
                 toDo = false;
             }
 
