@@ -267,7 +267,7 @@ namespace plotterREClib
                 {
                     maxNameLength = 1;
                 }
-                // The name column is 1 to 30 characters wide; longer names are cut at line 248.
+                // The name column is 1 to 30 characters wide; longer names are cut below.
                 maxNameLength = Math.Max(1, Math.Min(maxNameLength, 30));
 
                 var sb = new StringBuilder();
