@@ -133,15 +133,15 @@ namespace plotterREClib
 			// 
 			tableLayoutPanelMain.BackColor = Color.Red;
 			tableLayoutPanelMain.ColumnCount = 1;
-			tableLayoutPanelMain.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, ConstantTable.dj(0)));
+			tableLayoutPanelMain.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, ConstantTable.GetFloat(0)));
 			tableLayoutPanelMain.Controls.Add(panelBase, 0, 0);
 			tableLayoutPanelMain.Dock = DockStyle.Fill;
 			tableLayoutPanelMain.Location = new Point(2, 2);
 			tableLayoutPanelMain.Name = EncodedStringStore.LookupString(33063);
 			tableLayoutPanelMain.RowCount = 1;
 			tableLayoutPanelMain.RowStyles.Add(new RowStyle());
-			tableLayoutPanelMain.RowStyles.Add(new RowStyle(SizeType.Absolute, ConstantTable.dj(1)));
-			tableLayoutPanelMain.Size = new Size(ConstantTable.dh(5), ConstantTable.dh(6));
+			tableLayoutPanelMain.RowStyles.Add(new RowStyle(SizeType.Absolute, ConstantTable.GetFloat(1)));
+			tableLayoutPanelMain.Size = new Size(ConstantTable.GetInt(5), ConstantTable.GetInt(6));
 			tableLayoutPanelMain.TabIndex = 0;
 			// 
 			// panelBase
@@ -153,13 +153,13 @@ namespace plotterREClib
 			panelBase.Location = new Point(0, 0);
 			panelBase.Margin = new Padding(0);
 			panelBase.Name = EncodedStringStore.LookupString(33036);
-			panelBase.Size = new Size(ConstantTable.dh(5), ConstantTable.dh(6));
+			panelBase.Size = new Size(ConstantTable.GetInt(5), ConstantTable.GetInt(6));
 			panelBase.TabIndex = 0;
 			// 
 			// BaseForm
 			// 
 			AllowDrop = true;
-			AutoScaleDimensions = new SizeF(ConstantTable.dj(2), ConstantTable.dj(3));
+			AutoScaleDimensions = new SizeF(ConstantTable.GetFloat(2), ConstantTable.GetFloat(3));
 			AutoScaleMode = AutoScaleMode.Font;
 			BackColor = Color.Chartreuse;
 			BackgroundImageLayout = ImageLayout.None;
@@ -167,7 +167,7 @@ namespace plotterREClib
 			DoubleBuffered = true;
 			Name = EncodedStringStore.LookupString(33030);
 			Padding = new Padding(2, 2, 2, 2);
-			Size = new Size(ConstantTable.dh(7), ConstantTable.dh(8));
+			Size = new Size(ConstantTable.GetInt(7), ConstantTable.GetInt(8));
 			tableLayoutPanelMain.ResumeLayout(false);
 			tableLayoutPanelMain.PerformLayout();
 			ResumeLayout(false);

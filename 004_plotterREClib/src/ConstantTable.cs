@@ -5,7 +5,7 @@ namespace plotterREClib
 {
     internal static class ConstantTable
     {
-        public static float dj(int index)
+        public static float GetFloat(int index)
         {
             switch (index)
             {
@@ -17,7 +17,7 @@ namespace plotterREClib
             }
         }
 
-        public static int dh(int index)
+        public static int GetInt(int index)
         {
             return 150;
         }
