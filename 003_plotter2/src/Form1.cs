@@ -23,7 +23,6 @@ namespace plotter2
       InitializeComponent();
       // Imposta il titolo della finestra con la versione
       var version = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version;
-      // The title shows the assembly version.
       this.Text = $"plotter2 {version}";
 
       _graphicForm = new GraphicForm();
