@@ -14,7 +14,6 @@ Public Class Base64
     ''' <param name="dec">Текст</param>
     ''' <returns>Строка закодированного текста</returns>
     Public Shared Function Encode(ByVal dec As String) As String
-        Dim bytes_1(dec.Length) As Byte
         ' ASCII turns characters outside 0–127 into '?', so such text does not round-trip.
         Return EncodeFromBytes(System.Text.Encoding.ASCII.GetBytes(dec))
     End Function
@@ -175,7 +174,7 @@ Public Class ResizeableControl
             Select Case ObjectEdge
                 Case EdgeEnum.TopLeft
                     ' This square matches the corner hit zone.
-                    g.FillRectangle(Brushes.Fuchsia, 0, 0, CType(HighlightWidth * 4, Integer), CType(HighlightWidth * 4, Integer))
+                    g.FillRectangle(Brushes.Fuchsia, 0, 0, HighlightWidth * 4, HighlightWidth * 4)
                     IsHighlightDrawn = True
                 Case EdgeEnum.Left
                     g.FillRectangle(Brushes.Fuchsia, 0, 0, HighlightWidth, CurrentControl.Height)
