@@ -68,7 +68,6 @@ Public Class FormSelection
         If Me.group_items.Height < 144 Then Me.group_items.Height = 144
 
         'adjust sizes
-        Dim ah As Integer = Me.group_items.Height
         ' Widest radio plus fixed margins and the 120 px button column; a widest radio of 100 px
         ' gives 358.
         Me.Width = 22 + max_width_label + 10 + 11 + 120 + 20 + 60 + 15 ' 22 + larghezza massima radio + margini + colonna pulsanti + margine a destra

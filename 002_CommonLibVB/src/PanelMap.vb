@@ -24,7 +24,6 @@ Public Class PanelMap
 
         ' ricalcola il percento
         Public Sub UpdatePerc()
-            Dim tot_num As Double = TotalNum
             For x As Integer = 0 To Count - 1
                 ' Perc is each item's share of the total; for example, Num 30 of a total of 120
                 ' gives 0.25.

@@ -61,8 +61,6 @@ Public Class TermFormHexMessage
     Private Function _validate_msg() As Boolean
         Dim msg = TextBoxHexMessage.Text
         Dim lines = msg.Split(New String() {" ", vbTab, vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
-        Dim byte_array(lines.Length - 1) As Byte
-        Dim pos As Integer = 0
         msg = ""
         For Each line In lines
             Dim value As Byte = 0
@@ -72,9 +70,7 @@ Public Class TermFormHexMessage
                 MsgBox("overflow exception:" + vbCrLf + line, MsgBoxStyle.Information, "Hex Message")
                 Return False
             End Try
-            byte_array(pos) = value
             msg += value.ToString("X2") + " "
-            pos += 1
         Next
 
         TextBoxHexMessage.Text = msg
