@@ -421,7 +421,7 @@ Public Class Clock
             _secondHand.Value = _dateTime.Second
         Else
             ' For clocks with Sweep Motion Second-hand, use both the seconds and milliseconds components
-            _secondHand.Value = _dateTime.Second + _dateTime.Millisecond / CDbl(1000)
+            _secondHand.Value = _dateTime.Second + _dateTime.Millisecond / 1000
         End If
 
         ' Calculate Minute-hand value:
@@ -430,11 +430,11 @@ Public Class Clock
             _minuteHand.Value = _dateTime.Minute
         Else
             ' For clocks with Sweep Motion Minute-hand, use both the minutes and seconds components
-            _minuteHand.Value = _dateTime.Minute + _dateTime.Second / CDbl(60)
+            _minuteHand.Value = _dateTime.Minute + _dateTime.Second / 60
         End If
 
         ' Calculate Hour-hand value (only Sweep motion):
-        _hourHand.Value = _dateTime.Hour + _dateTime.Minute / CDbl(60)
+        _hourHand.Value = _dateTime.Hour + _dateTime.Minute / 60
 
         ' TimeChanged fires only when the seconds component differs from the last update. At a 100
         ' ms frequency it fires once per second. After a pause, it stays silent if the clock
