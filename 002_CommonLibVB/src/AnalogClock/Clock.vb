@@ -10,7 +10,7 @@ DefaultEvent("TimeChanged"),
 ToolboxBitmap(GetType(Clock), "clock.bmp"),
 DefaultBindingProperty("UtcOffset"),
 Description("Displays analog clock."),
-DebuggerDisplay("DateTime = {DateTime}")>
+DebuggerDisplay("DateTime = {Value}")>
 Public Class Clock
     Inherits UserControl
 
