@@ -17,14 +17,11 @@ Public Class VerticalTabbedPanel
         Dim top As Integer
         Dim invisible_count As Integer = 0
         Dim button0 As TabbedPanel.Button
-        Dim radio As RadioButton
         For i = 0 To Buttons.Count - 1 Step 1
             button0 = Buttons(i)
             If button0.Visible = False Then invisible_count = invisible_count + 1
             ' добавляем обработчик событий
-            radio = DirectCast(button0, RadioButton)
-            radio_Handlers(radio, True)
-            button0 = DirectCast(radio, TabbedPanel.Button)
+            radio_Handlers(button0, True)
             '
             button0.Left = Defaults.ButtonsSpace
             ' расчет координаты if only visible elem
