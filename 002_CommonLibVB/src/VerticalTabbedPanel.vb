@@ -16,21 +16,21 @@ Public Class VerticalTabbedPanel
         '
         Dim top As Integer
         Dim invisible_count As Integer = 0
-        Dim button0 As TabbedPanel.Button
+        Dim btn As TabbedPanel.Button
         For i = 0 To Buttons.Count - 1 Step 1
-            button0 = Buttons(i)
-            If button0.Visible = False Then invisible_count = invisible_count + 1
+            btn = Buttons(i)
+            If btn.Visible = False Then invisible_count = invisible_count + 1
             ' добавляем обработчик событий
-            radio_Handlers(button0, True)
+            radio_Handlers(btn, True)
             '
-            button0.Left = Defaults.ButtonsSpace
+            btn.Left = Defaults.ButtonsSpace
             ' расчет координаты if only visible elem
             top = (i - invisible_count) * (Defaults.ButtonHeight + Defaults.ButtonsSpace) + Defaults.ButtonsSpace
-            button0.Top = top
-            button0.Width = ButtonsPanel.Width - Defaults.ButtonsSpace * 2
-            button0.Height = Defaults.ButtonHeight
+            btn.Top = top
+            btn.Width = ButtonsPanel.Width - Defaults.ButtonsSpace * 2
+            btn.Height = Defaults.ButtonHeight
             ' добавляем Button в Panel
-            ButtonsPanel.Controls.Add(button0)
+            ButtonsPanel.Controls.Add(btn)
             ' resize
             ButtonsPanel.Height = ((i - invisible_count + 1) * (Defaults.ButtonHeight + Defaults.ButtonsSpace)) + Defaults.ButtonsSpace
         Next
