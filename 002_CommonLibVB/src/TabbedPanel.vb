@@ -169,10 +169,10 @@ Partial Public Class TabbedPanel
     ''' Assigning through the indexer skips Add's duplicate-key check.
     ''' </summary>
     Public Sub SwapItems(pos1 As Integer, pos2 As Integer)
-        Dim _1 As Button = Buttons(pos1)
-        Dim _2 As Button = Buttons(pos2)
-        Buttons(pos1) = _copy_item(_2)
-        Buttons(pos2) = _copy_item(_1)
+        Dim b1 As Button = Buttons(pos1)
+        Dim b2 As Button = Buttons(pos2)
+        Buttons(pos1) = _copy_item(b2)
+        Buttons(pos2) = _copy_item(b1)
     End Sub
 
     ''' <summary>
