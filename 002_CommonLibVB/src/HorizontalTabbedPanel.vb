@@ -139,9 +139,6 @@ Public Class HorizontalTabbedPanel : Inherits TabbedPanel
             Exit Sub
         End If
 
-        Dim scrollPanelWidth As Integer = subPanel.Width
-
-        Dim panelWidth As Integer = bPanel.Width
         Dim buttonWidth As Integer = TabbedPanel.Defaults.ButtonWidth + TabbedPanel.Defaults.ButtonsSpace
         Dim LeftToButton As Integer = 0
         Dim bPanelLeft As Integer = bPanel.Left

@@ -162,8 +162,6 @@ Public Class MaxTabbedPanelHoriz
             bPanel.Left = 0
             Exit Sub
         End If
-        Dim swp As Integer = subPanel.Width
-        Dim wbp As Integer = bPanel.Width
         Dim rws As Integer = Me.ButtonWidth + Me.ButtonsSpace
         Dim lbp As Integer = bPanel.Left
         ' If Left sits between button boundaries, it moves only the remainder, snapping to the

@@ -179,9 +179,6 @@ Public Class MaxTabbedPanelVert
             Exit Sub
         End If
 
-        Dim HeightFix As Integer = Me.subPanel.Height
-        Dim BarHeight As Integer = Me.bPanel.Height
-
         Dim StepHeight As Integer = Me.ButtonHeight + Me.ButtonsSpace
         Dim ToTop As Integer = bPanel.Top
 

@@ -96,9 +96,6 @@ Public Class VerticalTabbedPanel
             ButtonsPanel.Top = 0
             Exit Sub
         End If
-        Dim base_height As Integer = BaseButtonsPanel.Height
-        Dim panel_height As Integer = ButtonsPanel.Height
-        '
         Dim offset As Integer = Defaults.ButtonHeight + Defaults.ButtonsSpace
         Dim panel_top As Integer = ButtonsPanel.Top
         ' Top is never positive here, so the value being divided is not negative. A partial offset
