@@ -423,7 +423,7 @@ Partial Public Class TabbedPanel
             For i As Integer = 0 To _N - 1
                 ' Weight 1/(i+1) favours recent motion. With every difference 10: 10*(1/2+...+1/8)
                 ' ≈ 17.18, halved ≈ 8.59, so the speed is 9.
-                _average += CDbl(_deltas(i)) / CDbl(i + 1)
+                _average += _deltas(i) / (i + 1)
             Next
 
             _kine_speed = CInt(_average / 2)
