@@ -42,7 +42,7 @@ Partial Public Class TabbedPanel
 
     Private _LabelNoButtonsText As String = ""
     ''' <summary>
-    ''' Stored only, never read by the code in this file.
+    ''' Text that HorizontalTabbedPanel shows when no button is visible.
     ''' </summary>
     Public Property LabelNoButtonsText As String
         Get
