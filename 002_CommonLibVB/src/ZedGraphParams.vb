@@ -288,7 +288,7 @@ Public Class ZedGraphParams
             pane.YAxisList.RemoveAt(index)
             pane.CurveList.RemoveAt(index)
 
-            RaiseEvent GraphVarRemoved(Me, New GraphVarRemovedEventArgs(CType(_options.GraphVars(index), ZedGraphVar)))
+            RaiseEvent GraphVarRemoved(Me, New GraphVarRemovedEventArgs(_options.GraphVars(index)))
 
             _options.GraphVars.RemoveAt(index)
             ' After a removal every curve is pointed back at its own axis by position. Shared axes
@@ -724,8 +724,6 @@ Public Class ZedGraphParams
         ' GraphVarRemoved for each variable.
         While _zedgraph.GraphPane.CurveList.Count > 0
             Dim index As Integer = 0
-            Dim axis As Axis = _zedgraph.GraphPane.YAxisList(index)
-            Dim curve As LineItem = CType(_zedgraph.GraphPane.CurveList(index), LineItem)
             _zedgraph.GraphPane.YAxisList.RemoveAt(index)
             _zedgraph.GraphPane.CurveList.RemoveAt(index)
 
