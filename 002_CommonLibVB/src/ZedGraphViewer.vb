@@ -360,10 +360,8 @@ Public Class ZedGraphViewer
 
             ' Salta alla prossima coppia
             Dim colIdNode As XmlNode = idRow(i)
-            Dim colIdValueNode As XmlNode = idRow(i + 1)
 
             Dim colIdLabel As XmlNode = colIdNode.SelectSingleNode("ss:Data", nsManager)
-            Dim colIdValue As XmlNode = colIdValueNode.SelectSingleNode("ss:Data", nsManager)
 
             If colIdLabel IsNot Nothing AndAlso colIdLabel.InnerText = "id" Then
                 numSignals += 1
@@ -390,7 +388,6 @@ Public Class ZedGraphViewer
         Dim widthRow = rows(6)
         Dim yminRow = rows(7)
         Dim ymaxRow = rows(8)
-        Dim typeRow = rows(9)
 
         For i As Integer = 0 To numSignals - 1
             ' Signal i reads its value from column 2*i+1, e.g. i = 2 reads column 5.
