@@ -6,7 +6,7 @@ Partial Public Class ZedGraphFormLegend
     '**********************************************************************************************
 
 
-    Public Event AxisChanged(legend_name As String, new_axis_legend_name As String)
+    Public Event AxisChanged(legend_name As String, new_axis_legend_index As String)
     ''' <summary>
     ''' legend_name in every event is the row Tag, which holds the var's LegendText, not the
     ''' TranslationText shown in the Name column.
