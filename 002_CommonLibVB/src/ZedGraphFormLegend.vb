@@ -347,15 +347,15 @@ Partial Public Class ZedGraphFormLegend
             ' below already carries the legend name.
             row.Tag = v.LegendText
 
-            ' Column 1: En 
+            ' En
             row.Cells("En").Value = v.En
             row.Cells("En").ReadOnly = _DisableEnButtons
 
-            ' Column 1b: Vis checkbox (always editable)
+            ' Vis checkbox (always editable)
             row.Cells("Vis").Value = v.Visible
             row.Cells("Vis").ReadOnly = False
 
-            ' Column 2: Axis - dropdown with legends available
+            ' Axis - dropdown with legends available
             Dim axisCell As DataGridViewComboBoxCell = CType(row.Cells("Axis"), DataGridViewComboBoxCell)
             ' Items are filled before Value because a combo cell value must be one of its items.
             axisCell.Items.Clear()
@@ -364,16 +364,16 @@ Partial Public Class ZedGraphFormLegend
             ' its own axis.
             axisCell.Value = If(ref_index = -1, v.TranslationText, vars(ref_index).TranslationText)
 
-            ' Column 3: Name
+            ' Name
             row.Cells("Name").Value = v.TranslationText
             row.Cells("Name").ReadOnly = True
 
 
-            ' Column 4: Unit
+            ' Unit
             row.Cells("Unit").Value = v.Unit
             row.Cells("Unit").ReadOnly = True
 
-            ' Column 5: Value (hidden by default)
+            ' Value (hidden by default)
             If _showValueColumn Then
                 ' Set only if the column is shown at rebuild time; turning ShowValueColumn on
                 ' later leaves these cells empty until UpdateLabelValue fills them.
@@ -382,7 +382,7 @@ Partial Public Class ZedGraphFormLegend
                 row.Cells("Value").ReadOnly = True
             End If
 
-            ' Column 6: Colour swatch (background colour only)
+            ' Colour swatch (background colour only)
             Dim colorValue As Color = If(ref_index = -1, v.PlotColor, _var_colors(ref_index))
             ' The swatch shows the colour of the axis var, while the Name cell below always shows
             ' the row's own colour.
