@@ -513,7 +513,7 @@ Partial Public Class ZedGraphFormLegend
             End If
         Next
         ' Update Color cell only when the row represents the axis's own variable
-        Dim axisLegendName As String = CStr(CType(targetRow.Cells("Axis"), DataGridViewComboBoxCell).Value)
+        Dim axisLegendName As String = CStr(targetRow.Cells("Axis").Value)
         Dim myName As String = CStr(targetRow.Cells("Name").Value)
         ' The swatch follows this colour only when the row is its own axis; rows pointing at
         ' another var keep that var's colour.
