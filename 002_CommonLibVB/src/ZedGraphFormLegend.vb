@@ -161,8 +161,6 @@ Partial Public Class ZedGraphFormLegend
 
             ' Clear selection when it occurs to prevent blue highlighting
             AddHandler _grid.SelectionChanged, Sub(sender, e)
-                                                   ' Clearing on every SelectionChanged keeps cells
-                                                   ' from ever showing as selected.
                                                    _grid.ClearSelection()
                                                End Sub
 
