@@ -251,16 +251,16 @@ Public Class ZedGraphParams
 
     Private Sub _zedgraph_DoubleClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles _zedgraph.DoubleClick
         Dim zedgraph As ZedGraphControl = DirectCast(sender, ZedGraphControl)
-        Dim max_object As Object = New Object
+        Dim nearest_object As Object = New Object
 
         Dim index As Integer
         Using g As Graphics = zedgraph.CreateGraphics
-            zedgraph.GraphPane.FindNearestObject(e.Location, g, max_object, index)
+            zedgraph.GraphPane.FindNearestObject(e.Location, g, nearest_object, index)
         End Using
 
         ' Only a hit on a Y axis opens the dialog. The axis index doubles as the variable index
         ' because the lists are aligned.
-        If TypeOf max_object Is YAxis Then
+        If TypeOf nearest_object Is YAxis Then
             Dim p As Point = MousePosition()
             ' Places the dialog 10 pixels right of and below the cursor, in screen coordinates.
             p.X = p.X + 10
