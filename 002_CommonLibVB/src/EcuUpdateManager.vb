@@ -208,12 +208,10 @@ Public Class EcuUpdateManager
 
         ' add default values
         Dim dr As DataRow = Me._ds.Tables(_TABLE_ARCHIVE).NewRow()
-        ' Positional writes that follow the ArchiveSectionColumns order: creation time,
-        ' modification time, Rev "0", empty Note. Reordering the enum changes what lands here.
-        dr(0) = DateTime.UtcNow.ToString("yyyy-MM-dd HH:mm:ss")
-        dr(1) = DateTime.UtcNow.ToString("yyyy-MM-dd HH:mm:ss")
-        dr(2) = "0"
-        dr(3) = ""
+        dr(ArchiveSectionColumns.UtcDateCreation) = DateTime.UtcNow.ToString("yyyy-MM-dd HH:mm:ss")
+        dr(ArchiveSectionColumns.UtcDateModification) = DateTime.UtcNow.ToString("yyyy-MM-dd HH:mm:ss")
+        dr(ArchiveSectionColumns.Rev) = "0"
+        dr(ArchiveSectionColumns.Note) = ""
         Me._ds.Tables(_TABLE_ARCHIVE).Rows.Add(dr)
     End Sub
     Private Sub _create_default_section_software()
@@ -313,9 +311,7 @@ Public Class EcuUpdateManager
 
         ' elenco gruppi
         For Each r As DataRow In Me.GetTableSoftwareRows
-            ' Index 7 is Group in SoftwareSectionColumns; this and the other positional indexes
-            ' below follow that enum order.
-            Dim s = CStr(r(7))
+            Dim s = CStr(r(SoftwareSectionColumns.Group))
             If Not (l.Contains(s)) Then l.Add(s)
         Next
 
@@ -327,7 +323,7 @@ Public Class EcuUpdateManager
     Public Function FindSoftwareByName(p_software_name As String) As SoftwareInfoCollection
         Dim result As New SoftwareInfoCollection
         For Each r As DataRow In Me.GetTableSoftwareRows
-            If r(1) = p_software_name Then
+            If r(SoftwareSectionColumns.SoftwareName) = p_software_name Then
                 Dim si As New SoftwareInfo(r)
                 result.Add(si)
             End If
@@ -346,8 +342,8 @@ Public Class EcuUpdateManager
     Public Function FindSoftwareByGroupAndHardware(p_group As String, p_hardware As String) As SoftwareInfoCollection
         Dim result As New SoftwareInfoCollection
         For Each r As DataRow In Me.GetTableSoftwareRows
-            If r(7) = p_group Then
-                Dim hshs = r(3).ToString()
+            If r(SoftwareSectionColumns.Group) = p_group Then
+                Dim hshs = r(SoftwareSectionColumns.Hardware).ToString()
                 If hshs = p_hardware Then
                     ' hardware found (exact match)
                     Dim si As New SoftwareInfo(r)
@@ -357,7 +353,7 @@ Public Class EcuUpdateManager
                     Dim hhs = hshs.Split(New String() {","}, StringSplitOptions.RemoveEmptyEntries)
                     If hhs.Length <> 0 Then
                         If hhs.Length = 1 Then
-                            If r(3) = p_hardware Then
+                            If r(SoftwareSectionColumns.Hardware) = p_hardware Then
                                 ' hardware found (singolo hardware)
                                 Dim sit As New SoftwareInfo(r)
                                 result.Add(sit)
@@ -392,7 +388,7 @@ Public Class EcuUpdateManager
     ''' </summary>
     Public Function FindSoftwareByNameAndCalib(p_software_name As String, p_calibration_name As String) As SoftwareInfo
         For Each r As DataRow In Me.GetTableSoftwareRows
-            If r(1) = p_software_name AndAlso r(2) = p_calibration_name Then
+            If r(SoftwareSectionColumns.SoftwareName) = p_software_name AndAlso r(SoftwareSectionColumns.CalibName) = p_calibration_name Then
                 Return New SoftwareInfo(r)
             End If
         Next
