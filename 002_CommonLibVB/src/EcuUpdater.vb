@@ -294,7 +294,6 @@ Public Class EcuUpdater
     ''' </summary>
     Public Function TableRows(ByVal s As EcuUpdater.Section) As DataRowCollection
         Dim stmp = s.ToString()
-        Dim field_names As String() = _get_nomi(s)
 
         Return _ds.Tables(stmp).Rows
 
@@ -470,8 +469,7 @@ Public Class EcuUpdater
         Dim s As Section = Section.CALIBRATION
         Dim stmp = s.ToString()
         For Each r As DataRow In _ds.Tables(stmp).Rows
-            ' Column 1 is Group in the SectionCalibration order.
-            Dim gr As String = CStr(r.Item(1))
+            Dim gr As String = CStr(r.Item(SectionCalibration.Group))
             If l.IndexOf(gr) = -1 Then l.Add(gr)
         Next
 
@@ -636,11 +634,10 @@ Public Class EcuUpdater
         Dim s As Section = Section.BASIC
         Dim stmp = s.ToString()
         Dim r As DataRow = _ds.Tables(stmp).NewRow()
-        ' Positions follow SectionBasic: time, Rev, Note. Rev starts at "0" so Basic_Rev can
-        ' convert it.
-        r(0) = ""
-        r(1) = "0"
-        r(2) = ""
+        ' Rev starts at "0" so Basic_Rev can convert it.
+        r(SectionBasic.UtcDateModification) = ""
+        r(SectionBasic.Rev) = "0"
+        r(SectionBasic.Note) = ""
 
         _ds.Tables(stmp).Rows.Add(r)
 
