@@ -440,7 +440,7 @@ Public Class EcuUpdater
             ' hardware must match exactly. The first row that matches wins.
             If b.Calibration.StartsWith(r(SectionCalibration.Nome.ToString())) And
                 b.Firmware = r(SectionCalibration.Firmware.ToString()) And
-                b.Hardware = r(SectionFirmware.Hardware.ToString()) Then
+                b.Hardware = r(SectionCalibration.Hardware.ToString()) Then
                 Return r
             End If
 
