@@ -172,12 +172,12 @@ Public Module CryptEngine
     End Function
 
     Sub EncryptDialog(program_title As String)
-        Dim dialogTodecrypt As OpenFileDialog = New OpenFileDialog()
-        dialogTodecrypt.FileName = ""
-        dialogTodecrypt.Filter = "Decrypted files (*.xml)|*.xml|All files (*.*)|*.*"
-        dialogTodecrypt.FilterIndex = 1
-        If dialogTodecrypt.ShowDialog() = DialogResult.OK Then
-            EncryptFile(dialogTodecrypt.FileName, program_title)
+        Dim dialogToencrypt As OpenFileDialog = New OpenFileDialog()
+        dialogToencrypt.FileName = ""
+        dialogToencrypt.Filter = "Decrypted files (*.xml)|*.xml|All files (*.*)|*.*"
+        dialogToencrypt.FilterIndex = 1
+        If dialogToencrypt.ShowDialog() = DialogResult.OK Then
+            EncryptFile(dialogToencrypt.FileName, program_title)
         End If
     End Sub
 
